@@ -1,0 +1,89 @@
+Option Strict Off
+Option Explicit On
+Imports System.Data.Odbc
+
+''' <summary>
+''' The store section is this runtime type's name with "class" removed, e.g. "UserOptionSettings".
+''' Renaming the class changes where values are read and written.
+''' </summary>
+Public Class classUserOptionSettings
+
+  Private mTmpResult As Object = Nothing
+  Private mSettingCls As classSetting = Nothing
+
+  Public Sub New(ByVal DBConString As String, ByVal User_ID As String)
+    Try
+      mSettingCls = New classSetting(DBConString, gTablePrefix & "User", User_ID)
+    Catch ex As Exception
+      Throw
+    End Try
+  End Sub
+
+  Public Sub New(ByVal DBCon As OdbcConnection, ByVal User_ID As String, Optional ByVal DBTrans As OdbcTransaction = Nothing)
+    Try
+      mSettingCls = New classSetting(DBCon, gTablePrefix & "User", User_ID, DBTrans)
+    Catch ex As Exception
+      Throw
+    End Try
+  End Sub
+
+  Public Property InplaceSpellCheck As Boolean
+    Get
+      ' A Static local in an instance getter caches one value per instance. It is loaded on the
+      ' first read, and the setter does not refresh it.
+      Static mState As String = Nothing
+      If mState Is Nothing Then
+        ' The flag is saved as a number; Convert.ToBoolean reads any nonzero value as True.
+        mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric)
+        If mTmpResult Is Nothing Then
+          ' Nothing means the user has saved no value, so in-place checking defaults to on.
+          mState = CStr(True)
+        Else
+          mState = CStr(Convert.ToBoolean(mTmpResult))
+        End If
+      End If
+      Return CBool(mState)
+    End Get
+    Set(ByVal value As Boolean)
+      mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric) = value
+    End Set
+  End Property
+
+  Public Property AutoSpellCheck As Boolean
+    Get
+      Static mState As String = Nothing
+      If mState Is Nothing Then
+        mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AutoSpellCheck", SettingValueType.Numeric)
+        If mTmpResult Is Nothing Then
+          mState = CStr(False)
+        Else
+          mState = CStr(Convert.ToBoolean(mTmpResult))
+        End If
+      End If
+      Return CBool(mState)
+    End Get
+    Set(ByVal value As Boolean)
+      mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AutoSpellCheck", SettingValueType.Numeric) = value
+    End Set
+  End Property
+
+  Public Property TimeFormat As String
+    Get
+      Static mState As String = Nothing
+      If mState Is Nothing Then
+        mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "TimeFormat", SettingValueType.Text)
+        If mTmpResult Is Nothing Then
+          ' This is the default format used when the user has saved none.
+          mState = "Hh:Nn"
+        Else
+          mState = mTmpResult.ToString
+        End If
+      End If
+      Return mState
+    End Get
+    Set(ByVal value As String)
+      mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "TimeFormat", SettingValueType.Text) = value
+    End Set
+  End Property
+
+End Class
