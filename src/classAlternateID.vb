@@ -5,7 +5,7 @@ Public Class classAlternateID
 
     '		--- Constructors -----------------------------------------------------------------------------------
     Public Sub New()
-        MyBase.New(gTablePrefix & "AlternateID", gDBConnection)
+        MyBase.New(gTablePrefix & "AlternateID", gDBConnection, Nothing)
         mTableName = gTablePrefix & "AlternateID"
     End Sub
 
@@ -50,7 +50,7 @@ Public Class classAlternateID
             ' reject.
             Load(IDType, Owner_UID)
             If Not mValidRecord Then
-                Add(True)
+                MyBase.Add(True)
                 ' Type and owner are written only for a new row, because a loaded row already
                 ' matches both.
                 Me.AlternateIDType = IDType

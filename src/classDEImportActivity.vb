@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports SeltaNia.MyUtils
+Imports SeltaNia.MyUtils.MyODBC
 
 ''' <summary>
 ''' One row of DEImportActivity. DEImportFileUID ties it to its classDEImportFile.

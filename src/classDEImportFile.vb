@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports SeltaNia.MyUtils
+Imports SeltaNia.MyUtils.MyODBC
 
 ''' <summary>
 ''' One row of DEImportFile. ActivityDetail reaches its activity rows through this record's

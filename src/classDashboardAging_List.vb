@@ -1,4 +1,5 @@
 Imports SeltaNia.MyUtils
+Imports SeltaNia.SearchUtils
 
 ''' <summary>
 ''' Used to get the aging report for display

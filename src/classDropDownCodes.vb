@@ -164,7 +164,7 @@ Public Class classDropDownCodes
             Load(DDType, DDCode, Owner_UID)
             If mValidRecord Then Me.Clear() : Exit Sub
 
-            Me.Add(True)
+            MyBase.Add(True)
 
             With Me
                 .DropDownType = DDType
@@ -223,8 +223,8 @@ LeaveAndDoIt:
                 mRow("Code") = mRow("Code")
                 mRow("Description") = mRow("Description")
             Else
-                mRow("Code") = MyUtils.General.FormatStringCase(CStr(mRow("Code")), gSettings.DDCodeCaseFormat, 2)
-                mRow("Description") = MyUtils.General.FormatStringCase(CStr(mRow("Description")), gSettings.DDDescriptionCaseFormat, 2)
+                mRow("Code") = MyUtils.General.FormatStringCase(CStr(mRow("Code")), gSettings.General.DDCodeCaseFormat, 2)
+                mRow("Description") = MyUtils.General.FormatStringCase(CStr(mRow("Description")), gSettings.General.DDDescriptionCaseFormat, 2)
             End If
 
             'Save DropDownCode Change (We Do This Here, AFTER We've Read The OLD Value

@@ -45,7 +45,7 @@ Public Class classSettingsBackup
     Public Property Folder() As String
         Get
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "Folder", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "Folder", SettingValueType.Text)
 
                 ' Both a missing value and any read error fall back to the user's Documents
                 ' folder.
@@ -56,14 +56,14 @@ Public Class classSettingsBackup
             End Try
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "Folder", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "Folder", SettingValueType.Text) = Value
         End Set
     End Property
 
     Public Property LastBackupDate() As String
         Get
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "LastBackupDate", SettingValueType.Dates)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "LastBackupDate", SettingValueType.Dates)
                 ' "" means no backup is recorded, and it is also returned on any read error.
                 If mTmpResult Is Nothing Then Return ""
                 Return String.Format("{0:MM/dd/yyyy HH:mm:ss}", mTmpResult.ToString)
@@ -72,7 +72,7 @@ Public Class classSettingsBackup
             End Try
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "LastBackupDate", SettingValueType.Dates) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "LastBackupDate", SettingValueType.Dates) = Value
         End Set
     End Property
 
@@ -80,7 +80,7 @@ Public Class classSettingsBackup
         Get
             Dim lWarningDays As Int64 = 0
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "WarningDays", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "WarningDays", SettingValueType.Numeric)
                 ' If nothing is stored, the warning period defaults to 1 day.
                 If mTmpResult Is Nothing Then Return 1
                 ' CInt throws on a value outside Int32. The catch then shows the error and
@@ -93,7 +93,7 @@ Public Class classSettingsBackup
             End Try
         End Get
         Set(ByVal Value As Int32)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "WarningDays", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "WarningDays", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -101,7 +101,7 @@ Public Class classSettingsBackup
         Get
             Dim lBackupsToKeep As Int64 = 0
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric)
                 ' If nothing is stored, the count defaults to 0.
                 If mTmpResult Is Nothing Then Return 0
                 lBackupsToKeep = CInt(mTmpResult)
@@ -113,7 +113,7 @@ Public Class classSettingsBackup
             End Try
         End Get
         Set(ByVal Value As Int32)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -122,7 +122,7 @@ Public Class classSettingsBackup
             Try
                 ' The flag is stored as a number, and any nonzero value reads as True. A
                 ' missing value or a read error gives False.
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "Compress", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "Compress", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then Return False
                 Return System.Convert.ToBoolean(mTmpResult)
             Catch ex As Exception
@@ -130,7 +130,7 @@ Public Class classSettingsBackup
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "Compress", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "Compress", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -180,7 +180,7 @@ Public Class classSettingsPatient
         Get
             Try
                 ' A missing value or a read error gives False.
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "UseLastMiddleFirst", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "UseLastMiddleFirst", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then Return False
                 Return System.Convert.ToBoolean(mTmpResult)
             Catch ex As Exception
@@ -188,7 +188,7 @@ Public Class classSettingsPatient
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "UseLastMiddleFirst", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "UseLastMiddleFirst", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -200,7 +200,7 @@ Public Class classSettingsPatient
             Dim lPatientID As Int64
 
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     lPatientID = 1
                 Else
@@ -211,7 +211,7 @@ Public Class classSettingsPatient
                 ' example, a stored 41 returns 41 and leaves 42, and a missing value returns 1
                 ' and leaves 2.
                 If Increment Then
-                    mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric) = lPatientID + 1
+                    mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric) = lPatientID + 1
                 End If
             Catch ex As Exception
                 DisplayError(ex, True)
@@ -223,7 +223,7 @@ Public Class classSettingsPatient
             Return lPatientID
         End Get
         Set(ByVal Value As Int64)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "NextPatientID", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -234,14 +234,14 @@ Public Class classSettingsPatient
             Static sDefaultImage As Object = Nothing
 
             If sDefaultImage Is Nothing Then
-                sDefaultImage = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "DefaultImage", SettingValueType.Image)
+                sDefaultImage = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "DefaultImage", SettingValueType.Image)
             End If
 
             Return sDefaultImage
 
         End Get
         Set(ByVal Value As Object)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "DefaultImage", SettingValueType.Image) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "DefaultImage", SettingValueType.Image) = Value
         End Set
     End Property
 
@@ -289,7 +289,7 @@ Public Class classSettingsGeneral
 
             If sHomePhoneFormat Is Nothing Then
                 ' These format getters have no Try, so a failure in Item reaches the caller.
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "HomePhoneFormat", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "HomePhoneFormat", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     sHomePhoneFormat = "(###) ###-####"
                 Else
@@ -300,7 +300,7 @@ Public Class classSettingsGeneral
             Return sHomePhoneFormat
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "HomePhoneFormat", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "HomePhoneFormat", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -309,7 +309,7 @@ Public Class classSettingsGeneral
             Static sOfficePhoneFormat As String = Nothing
 
             If sOfficePhoneFormat Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OfficePhoneFormat", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OfficePhoneFormat", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     ' Unlike the other phone defaults, this default ends with an extra
                     ' parenthesized group of five # placeholders.
@@ -322,7 +322,7 @@ Public Class classSettingsGeneral
             Return sOfficePhoneFormat
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OfficePhoneFormat", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OfficePhoneFormat", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -331,7 +331,7 @@ Public Class classSettingsGeneral
             Static sCellPhoneFormat As String = Nothing
 
             If sCellPhoneFormat Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "CellPhoneFormat", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "CellPhoneFormat", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     sCellPhoneFormat = "(###) ###-####"
                 Else
@@ -342,7 +342,7 @@ Public Class classSettingsGeneral
             Return sCellPhoneFormat
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "CellPhoneFormat", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "CellPhoneFormat", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -351,7 +351,7 @@ Public Class classSettingsGeneral
             Static sOtherPhoneFormat As String = Nothing
 
             If sOtherPhoneFormat Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OtherPhoneFormat", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OtherPhoneFormat", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     sOtherPhoneFormat = "(###) ###-####"
                 Else
@@ -362,7 +362,7 @@ Public Class classSettingsGeneral
             Return sOtherPhoneFormat
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OtherPhoneFormat", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OtherPhoneFormat", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -371,7 +371,7 @@ Public Class classSettingsGeneral
             Static sOtherPhoneType As String = Nothing
 
             If sOtherPhoneType Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OtherPhoneType", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OtherPhoneType", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     ' With nothing stored this is "", and "" is cached, so it is not read
                     ' again.
@@ -384,7 +384,7 @@ Public Class classSettingsGeneral
             Return sOtherPhoneType
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "OtherPhoneType", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "OtherPhoneType", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -393,7 +393,7 @@ Public Class classSettingsGeneral
             Static sSSNFormat As String = Nothing
 
             If sSSNFormat Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "SSNFormat", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "SSNFormat", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     ' This default is used only when nothing is stored. A stored empty string
                     ' is kept as "".
@@ -406,7 +406,7 @@ Public Class classSettingsGeneral
             Return sSSNFormat
         End Get
         Set(ByVal Value As String)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "SSNFormat", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "SSNFormat", SettingValueType.Text) = Value
         End Set
     End Property
 
@@ -417,7 +417,7 @@ Public Class classSettingsGeneral
             Static sInplaceSpellCheck As String = Nothing
 
             If sInplaceSpellCheck Is Nothing Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     sInplaceSpellCheck = CStr(True)
                 Else
@@ -428,7 +428,7 @@ Public Class classSettingsGeneral
             Return CBool(sInplaceSpellCheck)
         End Get
         Set(ByVal Value As Boolean)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "InplaceSpellCheck", SettingValueType.Numeric) = Value
         End Set
     End Property
 
@@ -443,7 +443,7 @@ Public Class classSettingsGeneral
             If sDDCodeCaseFormat = StringCaseFormat.None Then
                 ' This uses the full type name, so the section is "classSettingsGeneral",
                 ' while the other properties of this class use "SettingsGeneral".
-                mTmpResult = mSettingCls.Item(Me.GetType.Name, "DDCode", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name, "DDCode", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     sDDCodeCaseFormat = StringCaseFormat.None
                 Else
@@ -459,7 +459,7 @@ Public Class classSettingsGeneral
         Set(ByVal Value As StringCaseFormat)
             ' Stored as the enum member name, which is the form Enum.Parse in the getter
             ' expects.
-            mSettingCls.Item(Me.GetType.Name, "DDCode", SettingValueType.Text) = Value.ToString
+            mSettingCls.Value(Me.GetType.Name, "DDCode", SettingValueType.Text) = Value.ToString
         End Set
     End Property
 
@@ -469,7 +469,7 @@ Public Class classSettingsGeneral
             Static sDDDescriptionCaseFormat As StringCaseFormat = StringCaseFormat.None
 
             If sDDDescriptionCaseFormat = StringCaseFormat.None Then
-                mTmpResult = mSettingCls.Item(Me.GetType.Name, "DDDescription", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name, "DDDescription", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     sDDDescriptionCaseFormat = StringCaseFormat.None
                 Else
@@ -481,7 +481,7 @@ Public Class classSettingsGeneral
 
         End Get
         Set(ByVal Value As StringCaseFormat)
-            mSettingCls.Item(Me.GetType.Name, "DDDescription", SettingValueType.Text) = Value.ToString
+            mSettingCls.Value(Me.GetType.Name, "DDDescription", SettingValueType.Text) = Value.ToString
         End Set
     End Property
 
@@ -523,7 +523,7 @@ Public Class classSettingsBELNERENActivityWriteOff
             Try
                 ' The value is stored as text and converted on read. Text that is not numeric,
                 ' or is outside Int32, falls through to the catch and returns 6.
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "MinsPerUnit", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "MinsPerUnit", SettingValueType.Text)
                 ' The default of 6 minutes per unit applies when the user has no stored value.
                 If mTmpResult Is Nothing Then mTmpResult = 6
                 Return System.Convert.ToInt32(mTmpResult)
@@ -533,14 +533,14 @@ Public Class classSettingsBELNERENActivityWriteOff
         End Get
         Set(ByVal Value As Int32)
             ' Written through the Text setting type to match how the getter reads it.
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "MinsPerUnit", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "MinsPerUnit", SettingValueType.Text) = Value
         End Set
     End Property
 
     Public Property TimeSpanMins() As Int32
         Get
             Try
-                mTmpResult = mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "TimeSpanMins", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "TimeSpanMins", SettingValueType.Text)
                 ' The default span is 120 minutes when the user has no stored value.
                 ' Unconvertible text also returns 120 through the catch.
                 If mTmpResult Is Nothing Then mTmpResult = 120
@@ -550,7 +550,7 @@ Public Class classSettingsBELNERENActivityWriteOff
             End Try
         End Get
         Set(ByVal Value As Int32)
-            mSettingCls.Item(Me.GetType.Name.Replace("class", ""), "TimeSpanMins", SettingValueType.Text) = Value
+            mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "TimeSpanMins", SettingValueType.Text) = Value
         End Set
     End Property
 

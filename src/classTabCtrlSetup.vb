@@ -2,6 +2,8 @@ Option Explicit On
 
 Imports System.Data.Odbc
 Imports SeltaNia.MyUtils
+Imports SeltaNia.MyUtils.MyODBC
+Imports SeltaNia.MyUtils.General
 ''' <summary>
 ''' Each row is one page of one tab control for one user. UserID is a login, "_System", or null for
 ''' the default layout, and PageOrder sets the tab order within that user and control.
@@ -109,7 +111,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
         Dim CtrlInstanceName As classTabCtrlSetup = Nothing
 
         Try
-            CtrlInstanceName = New classTabCtrlSetup(mDBCon, gTablePrefix, Nothing)
+            CtrlInstanceName = New classTabCtrlSetup(mDBCon, gTablePrefix)
             ' This copies only the rows GetNext still returns from the current position.
             While GetNext()
                 With CtrlInstanceName
@@ -279,7 +281,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                     LoadAll(tblTabCtrl, "")    'Reload default settings
                 Else
                     GetFirst()        'Settings exist for this User, get instance of defaults to overwrite user's settings
-                    loopTabCtrl = New classTabCtrlSetup(mDBCon, gTablePrefix, Nothing)
+                    loopTabCtrl = New classTabCtrlSetup(mDBCon, gTablePrefix)
                     ' "" loads the default (null user) rows, not the "_System" rows.
                     loopTabCtrl.LoadAll(TabControl, "")
                     While loopTabCtrl.GetNext()
@@ -363,7 +365,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
         Dim intPageSeq As Integer = 100     'Items not used - Set to Last
 
         Try
-            TabControlCls = New classTabCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            TabControlCls = New classTabCtrlSetup(gDBConnection, gTablePrefix)
             TabControlCls.LoadAll(WhichTabCtrl, gUserID)
             ' A fallback load returns "_System" or default rows. They are copied to the user
             ' first, so the saves below never overwrite shared layouts.

@@ -246,7 +246,7 @@ Public Class classUserBackupSettings
                 ' The category key comes from the type name with "class" removed, so this reads
                 ' "UserBackupSettings". Renaming the class changes the key and leaves stored
                 ' values behind under the old name.
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "BackupFolder", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "BackupFolder", SettingValueType.Text)
                 ' A missing value returns Nothing, not "". Only a failed read gives "".
                 If mTmpResult Is Nothing Then
                     result = mTmpResult
@@ -261,7 +261,7 @@ Public Class classUserBackupSettings
             Return result
         End Get
         Set(ByVal value As String)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "BackupFolder", SettingValueType.Text) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "BackupFolder", SettingValueType.Text) = value
         End Set
     End Property
 
@@ -271,7 +271,7 @@ Public Class classUserBackupSettings
             ' the read fails. Read errors are shown to the user, unlike the other getters here.
             Dim result As Long
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = 10
                 Else
@@ -285,7 +285,7 @@ Public Class classUserBackupSettings
             Return result
         End Get
         Set(ByVal value As Integer)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -294,7 +294,7 @@ Public Class classUserBackupSettings
         Get
             Dim result As Boolean
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "Compress", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "Compress", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = False
                 Else
@@ -308,7 +308,7 @@ Public Class classUserBackupSettings
             Return result
         End Get
         Set(ByVal value As Boolean)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "Compress", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "Compress", SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -354,7 +354,7 @@ Public Class classUserCustomSettings
 
     Public Property FormSize(ByVal TheForm As System.Windows.Forms.Form) As Drawing.Size
         Get
-            mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), TheForm.Name & "-Size", SettingValueType.Text)
+            mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), TheForm.Name & "-Size", SettingValueType.Text)
             If mTmpResult Is Nothing Then
                 Return TheForm.Size
             Else
@@ -371,7 +371,7 @@ Public Class classUserCustomSettings
         Set(ByVal value As Drawing.Size)
             ' The Size is handed over as is and read back by the getter in its ToString form. The
             ' key is per form name, so two forms with the same Name share one stored size.
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), TheForm.Name & "-Size", SettingValueType.Text) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), TheForm.Name & "-Size", SettingValueType.Text) = value
         End Set
     End Property
 
@@ -379,7 +379,7 @@ Public Class classUserCustomSettings
         Get
             Dim result As Drawing.Color
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "MainBackColor", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "MainBackColor", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = Drawing.Color.Gray
                 Else
@@ -395,7 +395,7 @@ Public Class classUserCustomSettings
         Set(ByVal value As Drawing.Color)
             ' The colour is stored as its signed ARGB integer. For example, opaque Gray
             ' (128,128,128) is &HFF808080, stored as -8355712, and FromArgb restores it.
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "MainBackColor", SettingValueType.Numeric) = value.ToArgb
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "MainBackColor", SettingValueType.Numeric) = value.ToArgb
         End Set
     End Property
 
@@ -404,7 +404,7 @@ Public Class classUserCustomSettings
             Dim result As Integer
             Try
 
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "WindowX", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "WindowX", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     ' With no stored value, the main form's current position is used. A read error
                     ' gives 0 instead.
@@ -419,7 +419,7 @@ Public Class classUserCustomSettings
             Return result
         End Get
         Set(ByVal value As Integer)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "WindowX", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "WindowX", SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -428,7 +428,7 @@ Public Class classUserCustomSettings
             Dim result As Integer
             Try
 
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "WindowY", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "WindowY", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = forMain.Location.Y
                 Else
@@ -441,7 +441,7 @@ Public Class classUserCustomSettings
             Return result
         End Get
         Set(ByVal value As Integer)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "WindowY", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "WindowY", SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -450,7 +450,7 @@ Public Class classUserCustomSettings
         Get
             Dim result As Long
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "SplitterDistance-" & SplitterName, SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "SplitterDistance-" & SplitterName, SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     ' -1 stands for "no stored distance", whether the value is missing or could
                     ' not be read. The key is per splitter name, so each splitter keeps its own
@@ -466,7 +466,7 @@ Public Class classUserCustomSettings
             Return result
         End Get
         Set(ByVal value As Long)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "SplitterDistance-" & SplitterName, SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "SplitterDistance-" & SplitterName, SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -476,7 +476,7 @@ Public Class classUserCustomSettings
             Try
                 ' The key is "SPC-" plus the panel name, one value per panel. It defaults to not
                 ' collapsed.
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "SPC-" & SplitterPanelName, SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "SPC-" & SplitterPanelName, SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = False
                 Else
@@ -489,14 +489,14 @@ Public Class classUserCustomSettings
             Return result
         End Get
         Set(ByVal value As Boolean)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "SPC-" & SplitterPanelName, SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "SPC-" & SplitterPanelName, SettingValueType.Numeric) = value
         End Set
     End Property
 
     Public Property ImportFolder As String
         Get
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "ImportFolder", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "ImportFolder", SettingValueType.Text)
                 ' Both a missing value and a failed read fall back to the user's Documents folder.
                 If mTmpResult Is Nothing Then mTmpResult = My.Computer.FileSystem.SpecialDirectories.MyDocuments
                 Return mTmpResult.ToString
@@ -505,14 +505,14 @@ Public Class classUserCustomSettings
             End Try
         End Get
         Set(ByVal value As String)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "ImportFolder", SettingValueType.Text) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "ImportFolder", SettingValueType.Text) = value
         End Set
     End Property
 
     Public Property AttachmentFolder As String
         Get
             Try
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "AttachmentFolder", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AttachmentFolder", SettingValueType.Text)
                 If mTmpResult Is Nothing Then mTmpResult = My.Computer.FileSystem.SpecialDirectories.MyDocuments
                 Return mTmpResult.ToString
             Catch
@@ -520,7 +520,7 @@ Public Class classUserCustomSettings
             End Try
         End Get
         Set(ByVal value As String)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "AttachmentFolder", SettingValueType.Text) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AttachmentFolder", SettingValueType.Text) = value
         End Set
     End Property
 
@@ -569,7 +569,7 @@ Public Class classUserListViewSettings
             ' a new instance is built, for example through classUser.ListView(True).
             Static result As InactiveListingFontStyle = InactiveListingFontStyle.Null
             If result = InactiveListingFontStyle.Null Then
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "InactiveListingFontStyle", SettingValueType.Text)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "InactiveListingFontStyle", SettingValueType.Text)
                 If mTmpResult Is Nothing Then
                     result = InactiveListingFontStyle.Both
                 Else
@@ -584,7 +584,7 @@ Public Class classUserListViewSettings
             Return result
         End Get
         Set(ByVal value As InactiveListingFontStyle)
-            mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "InactiveListingFontStyle", SettingValueType.Text) = value.ToString
+            mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "InactiveListingFontStyle", SettingValueType.Text) = value.ToString
         End Set
     End Property
 
@@ -594,7 +594,7 @@ Public Class classUserListViewSettings
             ' False is held as "True" or "False" and turned back into a Boolean on return.
             Static result As String = Nothing
             If result Is Nothing Then
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "AlternateRowHighlight", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AlternateRowHighlight", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = True
                 Else
@@ -609,7 +609,7 @@ Public Class classUserListViewSettings
 
         End Get
         Set(ByVal value As Boolean)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "AlternateRowHighlight", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "AlternateRowHighlight", SettingValueType.Numeric) = value
         End Set
     End Property
 
@@ -617,7 +617,7 @@ Public Class classUserListViewSettings
         Get
             Static result As String = Nothing
             If result Is Nothing Then
-                mTmpResult = mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "GridLines", SettingValueType.Numeric)
+                mTmpResult = mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "GridLines", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     result = False
                 Else
@@ -632,7 +632,7 @@ Public Class classUserListViewSettings
 
         End Get
         Set(ByVal value As Boolean)
-            Me.mSettingCls.Setting(Me.GetType().Name.Replace("class", ""), "GridLines", SettingValueType.Numeric) = value
+            Me.mSettingCls.Value(Me.GetType().Name.Replace("class", ""), "GridLines", SettingValueType.Numeric) = value
         End Set
     End Property
 

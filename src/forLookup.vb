@@ -198,7 +198,7 @@ Start:
     End Sub
 
     Private Sub lvMain_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvMain.ColumnClick
-        MyUtils.LVCtrl.lvColumnClick(sender, e, gUser.Settings.ListView.AlternateRowHighlight)
+        MyUtils.LVCtrl.lvColumnClick(sender, e, gUser.ListView.AlternateRowHighlight)
     End Sub
 
     Private Function CreateWhereClause() As String

@@ -60,12 +60,12 @@ Public Class forMain
     Private Sub forMe_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             With gUser
-                ._State(Me) = Me.Size
+                .Customization.FormSize(Me) = Me.Size
                 If Me.WindowState <> FormWindowState.Minimized Then
                     If Not gUser Is Nothing Then
-                        gUser._State(Me) = Me.Size
-                        gUser._State.WindowX = Me.Location.X
-                        gUser._State.WindowY = Me.Location.Y
+                        gUser.Customization.FormSize(Me) = Me.Size
+                        gUser.Customization.WindowX = Me.Location.X
+                        gUser.Customization.WindowY = Me.Location.Y
                     End If
                 End If
             End With
@@ -91,8 +91,8 @@ Public Class forMain
                 gSettings = New classSettings(gConnectionString, "")
                 gBELNERENSettings = New classBELNERENSettings
                 If Me.WindowState = FormWindowState.Normal Then
-                    Me.Size = gUser._State(Me)
-                    Me.Location = New System.Drawing.Point(gUser._State.WindowX, gUser._State.WindowY)
+                    Me.Size = gUser.Customization.FormSize(Me)
+                    Me.Location = New System.Drawing.Point(gUser.Customization.WindowX, gUser.Customization.WindowY)
                 End If
             End If
             Select Case mUtilityType

@@ -58,6 +58,23 @@ Module modDeclarations
 
     End Enum
 
+    ''' <summary>
+    ''' The kind of value an AuditLog row records (its FieldType column).
+    ''' </summary>
+    Public Enum eAuditTrailDataType
+        [String]
+        [Integer]
+        Currency
+    End Enum
+
+    ''' <summary>
+    ''' The host's 'Pricing Type' preference: by units of Rate minutes at Price, or by the hour at HourlyPrice.
+    ''' </summary>
+    Public Enum PricingType
+        Units
+        Hourly
+    End Enum
+
 
     Friend Enum MyTabControls
 

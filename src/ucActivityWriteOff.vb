@@ -137,7 +137,7 @@ Public Class ucActivityWriteOff
     Private Sub SetuplvActivity()
         Dim TempCol As ColumnHeader = Nothing
         Try
-            mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
             Call mLvCtrlActivityCls.LoadAll(MyListViewControl.ActivityWriteOff, gUserID) 'this adds collumns to the listview itself
 
@@ -490,7 +490,7 @@ Public Class ucActivityWriteOff
         Dim ID As Long = 0
         Try
             ID = Val(CType(sender, TextBox).Text.Trim)
-            PeopleCls = New classPeople(gDBConnection, Nothing)
+            PeopleCls = New classPeople(gDBConnection)
             PeopleCls.LoadByID(ID)
 
             If PeopleCls.ID > 0 Then
@@ -514,7 +514,7 @@ Public Class ucActivityWriteOff
         Dim PatientID As String = ""
 
         Try
-            PeopleCls = New classPeople(gDBConnection, Nothing)
+            PeopleCls = New classPeople(gDBConnection)
 
             PatientID = PeopleCls.Lookup(False, "Name", True)
             If Not String.IsNullOrWhiteSpace(PatientID) Then

@@ -5,6 +5,7 @@ Imports System.Data.Odbc
 Imports SeltaNia.MyUtils
 Imports SeltaNia.MyUtils.LVCtrl
 Imports SeltaNia.MyUtils.MyODBC
+Imports SeltaNia.MyUtils.General
 Imports CSharpUtils
 
 
@@ -211,7 +212,7 @@ Public Class ucDashboard
     ''' </summary>
     Private Sub SetupFinancial()
         Try
-            mLvCtrlAgingCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            mLvCtrlAgingCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
             classListViewCtrlSetup.LoadComb(MyListViewControl.DashboardAging, Me.combAgingFormat)
             Me.combAgingFormat.Text = gUser.BELNERENDashboardFinancial.AgingFormat
@@ -245,7 +246,7 @@ Public Class ucDashboard
         Try
 
 
-            mLvCtrlAgingCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            mLvCtrlAgingCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
             'TotalsTotal
             mLvCtrlAgingCls.LoadAll(MyListViewControl.DashboardAging, Me.combAgingFormat.Text)
@@ -273,7 +274,7 @@ Public Class ucDashboard
         Dim Col As ColumnHeader = Nothing
 
         Try
-            mLvCtrlTotalsCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            mLvCtrlTotalsCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
             'TotalsTotal
             mLvCtrlTotalsCls.LoadAll(MyListViewControl.DashboardTotals, gUserID)
@@ -749,7 +750,7 @@ Public Class ucDashboard
 
             If combFinancialType.Text = "Clients" Then
 
-                PayerCls = New classPeople(gDBConnection, Nothing)
+                PayerCls = New classPeople(gDBConnection)
 
                 ' Client IDs go through Val, so "12abc" looks up 12, and text with no leading
                 ' number looks up 0, which never passes the ID > 0 test.
@@ -766,7 +767,7 @@ Public Class ucDashboard
 
                 End If
             ElseIf combFinancialType.Text = "Providers" Then
-                ProviderCls = New classCareProvider(gDBConnection, Nothing)
+                ProviderCls = New classCareProvider(gDBConnection)
 
                 ' Provider IDs are looked up as text, not numbers.
                 ProviderCls.LoadByID(LookupText)
@@ -803,7 +804,7 @@ Public Class ucDashboard
         Try
             If combFinancialType.Text = "Clients" Then
 
-                PayerCls = New classPeople(gDBConnection, Nothing)
+                PayerCls = New classPeople(gDBConnection)
 
                 ' An empty result means the lookup was closed without a choice, and nothing
                 ' changes.
@@ -821,7 +822,7 @@ Public Class ucDashboard
                 End If
 
             ElseIf combFinancialType.Text = "Providers" Then
-                ProviderCls = New classCareProvider(gDBConnection, Nothing)
+                ProviderCls = New classCareProvider(gDBConnection)
 
                 LookupText = ProviderCls.Lookup(False, "LastName", True)
                 If Not String.IsNullOrWhiteSpace(LookupText) Then

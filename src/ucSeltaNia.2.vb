@@ -239,7 +239,7 @@ Partial Public Class ucSeltaNia
             Call LoadActivityComb(Me.combImportActivityDefaultActivity)
             Call LoadActivityComb(Me.combImportActivityActivity)
 
-            tbImportFileActivity.Text = gUser.Folders(False).ImportFolder
+            tbImportFileActivity.Text = gUser.Customization(False).ImportFolder
             SetuplvActivity()
         Catch ex As Exception
             modErrorHandler.DisplayError(ex, True)
@@ -253,7 +253,7 @@ Partial Public Class ucSeltaNia
         Try
             ' A new setup object each time, so a customised column definition is read again from
             ' the database.
-            mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix, Nothing)
+            mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
             mLvCtrlActivityCls.LoadAll(MyListViewControl.ImportActivity, combImportActivityFormat.Text)
             mLvCtrlActivityCls.SetupLVCtrl(lvActivity, Me.cmsLVActivity, AddressOf tsmiCustomizeActivity_Click)
@@ -300,7 +300,7 @@ Partial Public Class ucSeltaNia
             ' Lets the cleared list repaint before a long load.
             Application.DoEvents()
 
-            mImportActivityCls = New classDEImportActivity(gDBConnection, Nothing)
+            mImportActivityCls = New classDEImportActivity(gDBConnection)
 
             ' The last argument is the opposite of the checkbox: checked includes removed records,
             ' unchecked excludes them.

@@ -10,7 +10,7 @@ Partial Public Class ucSeltaNia
         Dim clPeople As classPeople = Nothing
         Dim lookupID As String = ""
         Try
-            clPeople = New classPeople(gDBConnection, Nothing)
+            clPeople = New classPeople(gDBConnection)
             lookupID = clPeople.Lookup(False, "Name", True)
             If Not String.IsNullOrWhiteSpace(lookupID) Then
                 clPeople.LoadByID(CLng(lookupID))
@@ -43,8 +43,8 @@ Partial Public Class ucSeltaNia
             End If
             result = MsgBox("Update Selected Activities?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
             If result = MsgBoxResult.Yes Then
-                activity = New classDEImportActivity(gDBConnection, Nothing)
-                people = New classPeople(gDBConnection, Nothing)
+                activity = New classDEImportActivity(gDBConnection)
+                people = New classPeople(gDBConnection)
                 For Each lvItem As ListViewItem In Me.lvActivity.SelectedItems
                     activity.LoadByUID(lvItem.Name, False)
                     ' Only fields with a value entered are changed; empty inputs leave the
@@ -113,9 +113,9 @@ Partial Public Class ucSeltaNia
 
                 da = InitalizeAdapter(gDBConnection, "ActivityLog", Nothing, False, False, False, "")
                 da.Fill(importActivityLog)
-                listImportFile = New classDEImportFile(gDBConnection, Nothing)
-                listActivity = New classDEImportActivity(gDBConnection, Nothing)
-                people = New classPeople(gDBConnection, Nothing)
+                listImportFile = New classDEImportFile(gDBConnection)
+                listActivity = New classDEImportActivity(gDBConnection)
+                people = New classPeople(gDBConnection)
                 For Each item As ListViewItem In Me.lvActivity.Items
                     ' Only items with image 0 are posted; records already added or inactive are
                     ' passed over as well.
@@ -221,7 +221,7 @@ Partial Public Class ucSeltaNia
             End If
             result = MsgBox("Remove All Selected Activities From Temporary Activity Log Table?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
             If result = MsgBoxResult.Yes Then
-                activity = New classDEImportActivity(gDBConnection, Nothing)
+                activity = New classDEImportActivity(gDBConnection)
                 For Each lvItem As ListViewItem In Me.lvActivity.SelectedItems
                     activity.LoadByUID(lvItem.Name, False)
                     ' Each selected record is removed one at a time; the list is only rebuilt once

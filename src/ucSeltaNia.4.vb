@@ -280,7 +280,7 @@ Partial Public Class ucSeltaNia
 
         Try
             Dim intUnitsCount As Integer = 0
-            AL = New classDEImportActivity(gDBConnection, Nothing)
+            AL = New classDEImportActivity(gDBConnection)
             For Each SelectedLVI In lvActivity.Items
                 ' Only items whose image index is 0 are priced. One classDEImportActivity
                 ' instance is reloaded for each item.

@@ -182,7 +182,7 @@ Partial Public Class ucSeltaNia
     Private Sub SetupImportGeneralContact()
         Try
             LoadGeneralContactCategoryComb(Me.combImportGeneralContactCategory)
-            Me.tbImportGeneralContactFile.Text = gUser.ImportFolder
+            Me.tbImportGeneralContactFile.Text = gUser.Customization.ImportFolder
             SetuplvGeneralContact()
         Catch ex As Exception
             DisplayError(ex)
@@ -192,7 +192,7 @@ Partial Public Class ucSeltaNia
     Private Sub SetupImportRP()
         Try
             LoadRPTypeComb(Me.combImportRPType)
-            Me.tbImportRPFile.Text = gUser.ImportFolder
+            Me.tbImportRPFile.Text = gUser.Customization.ImportFolder
             SetuplvImportRP()
         Catch ex As Exception
             DisplayError(ex)
@@ -363,13 +363,13 @@ Partial Public Class ucSeltaNia
         Try
 
             If vbAns = MsgBoxResult.Yes Then
-                vFile = gUser.ImportFolder
+                vFile = gUser.Customization.ImportFolder
                 vFile = SelectFile("Select General Contact File To Import", vFile, , "Comma Separated Files (*.csv)|*.csv|Text Files (*.txt)|*.txt")
                 If vFile.Trim <> "" Then
                     Me.tbImportGeneralContactFile.Text = vFile
                     ' Stores the file's parent folder rather than the file, so the next browse
                     ' starts in that folder.
-                    gUser.ImportFolder = My.Computer.FileSystem.GetParentPath(vFile)
+                    gUser.Customization.ImportFolder = My.Computer.FileSystem.GetParentPath(vFile)
                 End If
             End If
 
@@ -568,7 +568,7 @@ Partial Public Class ucSeltaNia
             If vbAns = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
 
-                vGC = New classGeneralContact(gDBConnection, Nothing)
+                vGC = New classGeneralContact(gDBConnection)
 
                 ' Only valid rows that are not yet struck out are saved, so running the import
                 ' again skips rows already written.

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Data.Odbc
 Imports SeltaNia.MyUtils
+Imports SeltaNia.MyUtils.MyODBC
 
 Partial Public Class ucSeltaNia
     Inherits System.Windows.Forms.UserControl
@@ -138,7 +139,7 @@ Partial Public Class ucSeltaNia
         Try
             If dlgResults = MsgBoxResult.Yes Then
                 ' The dialog starts in the folder of the last chosen import file.
-                strFile = gUser.ImportFolder
+                strFile = gUser.Customization.ImportFolder
                 strFile = MyUtils.DotNetUtils.SelectFile("Select Responsible Party File To Import", strFile, "", "Comma Separated Files (*.csv)|*.csv|Text Files (*.txt)|*.txt")
             Else
             End If
@@ -147,7 +148,7 @@ Partial Public Class ucSeltaNia
                 tbImportRPFile.Text = strFile
                 ' Only the parent folder is remembered, so the next browse opens where this file
                 ' was.
-                gUser.ImportFolder = My.Computer.FileSystem.GetParentPath(strFile)
+                gUser.Customization.ImportFolder = My.Computer.FileSystem.GetParentPath(strFile)
             Else
             End If
 
@@ -365,7 +366,7 @@ Partial Public Class ucSeltaNia
                 Me.Cursor = Cursors.WaitCursor
                 ' One record object is reused for every row. LoadByID reloads it before each row's
                 ' values are applied.
-                objRP = New classResponsibleParty(gDBConnection, Nothing)
+                objRP = New classResponsibleParty(gDBConnection)
 
                 For Each objItem In lvImportRP.Items
 

@@ -77,4 +77,13 @@ Partial Public Class ucSeltaNia
 
     Private mLvCtrlImportRPCls As classListViewCtrlSetup
 
+    ''' <summary>
+    ''' Holds the imported row last loaded into lvImportRP; the list takes no label edits, so its rows stay as imported.
+    ''' </summary>
+    Private lvib As New ImportedItemBlock
+
+    Private Class ImportedItemBlock
+        Friend mControl As ListViewItem
+    End Class
+
 End Class

@@ -90,7 +90,7 @@ Partial Public Class ucSeltaNia
                 If ItemArray Is Nothing Then
                     lvActivity.Items.Add(lvItem)
                     Me.ToolTip1.SetToolTip(lvActivity, "Items = " & lvActivity.Items.Count)
-                    If gUser.ListView(False).AlternateRowHighlight Then lvActivity.SetAlternateRowColor(Drawing.Color.AliceBlue)
+                    If gUser.ListView(False).AlternateRowHighlight Then SetAlternateRowColor(lvActivity, Drawing.Color.AliceBlue)
                 Else
                     ItemArray(ItemArray.GetUpperBound(0)) = lvItem
                 End If
@@ -117,12 +117,12 @@ Partial Public Class ucSeltaNia
         Result = MsgBoxResult.Yes
         Try
             If Result = MsgBoxResult.Yes Then
-                SelectedFile = gUser(False).ImportFolder
+                SelectedFile = gUser.Customization(False).ImportFolder
                 SelectedFile = SelectFile("Select File To Import", SelectedFile, "", "Comma Separated Files (*.csv)|*.csv|Text Files (*.txt)|*.txt")
                 If Not SelectedFile.Trim = "" Then
                     tbImportFileActivity.Text = SelectedFile
                     ' The chosen file's folder becomes the starting folder for the next browse.
-                    gUser(False).ImportFolder = My.Computer.FileSystem.GetParentPath(SelectedFile)
+                    gUser.Customization(False).ImportFolder = My.Computer.FileSystem.GetParentPath(SelectedFile)
                 End If
             End If
         Catch ex As Exception
@@ -167,7 +167,7 @@ Partial Public Class ucSeltaNia
         Try
             Filename = My.Computer.FileSystem.GetFileInfo(tbImportFileActivity.Text).Name
             FileCreatedDate = My.Computer.FileSystem.GetFileInfo(tbImportFileActivity.Text).CreationTime
-            dFile = New classDEImportFile(gDBConnection, Nothing)
+            dFile = New classDEImportFile(gDBConnection)
             ' An import is identified by file name plus format and the file's creation date. The
             ' same file imported under another format counts as a separate import.
             dFile.Load(classDEImportFile.ImportFileType.Activity, Filename & "|" & combImportActivityFormat.Text, FileCreatedDate)
@@ -332,7 +332,7 @@ Partial Public Class ucSeltaNia
         Dim Parts() As String
 
         Try
-            People = New classPeople(gDBConnection, Nothing)
+            People = New classPeople(gDBConnection)
             ' Errors are rebuilt on every pass, so reprocessing reflects the current lookups only.
             DEActivity.ImportErrors = ""
 
@@ -517,7 +517,7 @@ Partial Public Class ucSeltaNia
         Try
             ' Val turns non-numeric text into 0, which finds no client and clears the box.
             ClientID = Val(CType(sender, TextBox).Text.Trim)
-            ClientRecord = New classPeople(gDBConnection, Nothing)
+            ClientRecord = New classPeople(gDBConnection)
             ClientRecord.LoadByID(ClientID)
             If ClientRecord.ID > 0 Then
                 CType(sender, TextBox).Text = ClientRecord.ID

@@ -388,7 +388,7 @@ Public Class Rpts
 
     Public Shared Function CreateSelectionString(ByVal DBConn As System.Data.Odbc.OdbcConnection, ByVal MyFormulas As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinitions, ByVal LVSearch As System.Windows.Forms.ListView, Optional ByVal ForCRW As Boolean = True) As String
         Dim SelectionString As String = ""
-        Dim SearchFieldCls As New classSearchField(DBConn, gTablePrefix, Nothing)
+        Dim SearchFieldCls As New classSearchField(DBConn, gTablePrefix)
         Dim LastSearchFieldID As String = Nothing
         Dim InGroup As Boolean = False
         Dim SelectionText As String = ""
@@ -757,7 +757,7 @@ Public Class Rpts
 
         Public Shared Sub SetReportSorting(ByVal DBConn As System.Data.Odbc.OdbcConnection, ByVal MyReport As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal LVSort As System.Windows.Forms.ListView)
 
-            Dim SearchFieldCls As New classSearchField(DBConn, gTablePrefix, Nothing)
+            Dim SearchFieldCls As New classSearchField(DBConn, gTablePrefix)
             Dim GroupDateOption As CrystalDecisions.CrystalReports.Engine.DateTimeGroupOptions
             Dim TempStr As String
             Dim GroupCount As Short

@@ -44,7 +44,7 @@ Namespace MyReports
 			Try
 				' Add(True) must run first so the setters below write into the new row. Preprocess
 				' runs before Save.
-				Add(True)
+				MyBase.Add(True)
 				With Me
                     .ReportSetupUniqueID = RptSetupID
                     .SearchFieldUniqueID = SrchFieldID
@@ -260,7 +260,7 @@ Namespace MyReports
 
 		Friend Sub Add(ByVal RptSetupID As String, ByVal ItemOrder As Integer, ByVal SrchFieldID As String, ByVal Asc As Boolean, ByVal Grp As Boolean, ByVal GrpOption As String, ByVal NewPG As Boolean, ByVal UserID As String)
 			Try
-				Add(True)
+				MyBase.Add(True)
 				With Me
                     .ReportSetupUniqueID = RptSetupID
                     .SearchFieldUniqueID = SrchFieldID
@@ -466,7 +466,7 @@ Namespace MyReports
 
 		Friend Sub Add(ByVal RptID As String, ByVal TblName As String, ByVal UserID As String)
 			Try
-				Add(True)
+				MyBase.Add(True)
 				With Me
                     .ReportUniqueID = RptID
                     .TableName = TblName
@@ -495,7 +495,7 @@ Namespace MyReports
                     ' Collection keys compare case-insensitively, so table names differing only in
                     ' case give one row per report.
                     If Not lTable.Contains(lSrchFieldCls.TableName) Then
-                        Add(True)
+                        MyBase.Add(True)
                         With Me
                             .ReportUniqueID = RptID
                             .TableName = lSrchFieldCls.TableName

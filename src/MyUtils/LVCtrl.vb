@@ -1,3 +1,5 @@
+Imports SeltaNia.MyUtils.General
+Imports SeltaNia.MyUtils.ToStr
 Namespace MyUtils
 ''' <summary>
 ''' Helpers that address ListView cells by column name instead of index; the first column is the
@@ -51,15 +53,15 @@ Friend Class LVCtrl
                 Case ListViewItemFormatType.BooleanValue
                     If CBool(Value) Then TmpVal = "Yes" Else TmpVal = "No"
                 Case ListViewItemFormatType.HomePhoneValue
-                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.HomePhoneFormat & "}", Value)
+                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.General.HomePhoneFormat & "}", Value)
                 Case ListViewItemFormatType.OfficePhoneValue
-                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.OfficePhoneFormat & "}", Value)
+                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.General.OfficePhoneFormat & "}", Value)
                 Case ListViewItemFormatType.CellPhoneValue
-                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.CellPhoneFormat & "}", Value)
+                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.General.CellPhoneFormat & "}", Value)
                 Case ListViewItemFormatType.OtherPhoneValue
-                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.OtherPhoneFormat & "}", Value)
+                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.General.OtherPhoneFormat & "}", Value)
                 Case ListViewItemFormatType.SSNValue
-                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.SSNFormat & "}", Value)
+                    If Value.Trim <> "" Then TmpVal = String.Format("{0:" & gSettings.General.SSNFormat & "}", Value)
 
 
                 Case Else
@@ -151,15 +153,15 @@ Friend Class LVCtrl
 
                     Case ListViewItemFormatType.HomePhoneValue
                         ' Blank values stay blank instead of being formatted.
-                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.HomePhoneFormat)
+                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.General.HomePhoneFormat)
                     Case ListViewItemFormatType.OfficePhoneValue
-                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.OfficePhoneFormat)
+                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.General.OfficePhoneFormat)
                     Case ListViewItemFormatType.CellPhoneValue
-                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.CellPhoneFormat)
+                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.General.CellPhoneFormat)
                     Case ListViewItemFormatType.OtherPhoneValue
-                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.OtherPhoneFormat)
+                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.General.OtherPhoneFormat)
                     Case ListViewItemFormatType.SSNValue
-                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.SSNFormat)
+                        If Value.Trim <> "" Then TmpVal = StringVal(Value, gSettings.General.SSNFormat)
 
                     Case ListViewItemFormatType.None
                         'all else, just display whatever data is there
@@ -201,7 +203,7 @@ Friend Class LVCtrl
     ''' the name of Columns(0), so the list needs at least one column.
     ''' </summary>
     Public Shared Sub SetlvSubItemFormat(ByRef Item As System.Windows.Forms.ListViewItem, ByVal ColName As String, ByVal LVCtrl As System.Windows.Forms.ListView, _
-                                   ByVal Color As System.Drawing.Color, ByVal Strike As Boolean, ByVal Reset As Boolean)
+                                   ByVal Color As System.Drawing.Color, ByVal Strike As Boolean, Optional ByVal Reset As Boolean = False)
         'not really useful if all items are the same but useful in some other cases
         Dim TmpVal As String = "" : Dim MyLVItem As ListViewItem = Nothing
 

@@ -115,6 +115,26 @@ Namespace MyUtils
         End Function
 
         ''' <summary>
+        ''' Copies the document's text, formatting kept, to the clipboard so that it can be pasted
+        ''' into a mail body.
+        ''' </summary>
+        Shared Sub CopyToClipBoard(ByRef FilePath As String)
+            Dim objapp As Word.Application = Nothing
+            Dim objDoc As Word._Document = Nothing
+            Try
+                objapp = New Word.Application()
+                objapp.Visible = False
+                objDoc = objapp.Documents.Open(FilePath)
+                objDoc.Range(0, objDoc.Characters.Count - 1).Copy()
+            Catch ex As Exception
+                DisplayError(ex, True)
+            Finally
+                objDoc = Nothing
+                If Not objapp Is Nothing Then objapp.Quit(False)
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Word stays running and visible with no Quit, so the user owns the window.
         ''' </summary>
         Shared Sub OpenDocument(ByRef FilePath As String)
