@@ -1,16 +1,53 @@
-Imports System.Reflection
+Imports SeltaNia
 
 Public Class StartTests
 
     ''' <summary>
-    ''' The Exchange module's activation check turns a code made for another key code away.
+    ''' A fresh host database gets the add-on's tables and version 1.14 at the first start; each
+    ''' module's screen then loads its data from it.
     ''' </summary>
     <Fact>
-    Public Sub ActivationCheckRefusesAWrongCode()
-        Dim Main As New SeltaNia.forMain
-        Dim Validate As MethodInfo = GetType(SeltaNia.forMain).GetMethod("ValidateAddOnActivationCode", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Assert.False(CBool(Validate.Invoke(Main, New Object() {"", "506F8GZ00L4M526506U0VJ7K6", "ABCDEFGHIJKLMNOPQRSTUVWXY"})))
-        Assert.False(CBool(Validate.Invoke(Main, New Object() {"", "506F8GZ00L4M526506U0VJ7K6", ""})))
+    Public Sub FirstStartCreatesTablesAndEachModuleLoads()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Assert.Equal(1L, CLng(TestHost.Scalar("Select Count(*) From NetDBVersion Where Version = 1.14")))
+            Assert.True(CLng(TestHost.Scalar("Select Count(*) From NetCtrlSetupListView")) > 0)
+            UpdateDB(gDBConnection, gUserID)
+            Assert.Equal(1L, CLng(TestHost.Scalar("Select Count(*) From NetDBVersion")))
+
+            Dim Exchange As New ucSeltaNia
+            Using TestHost.Host(Exchange)
+                Exchange.LoadData()
+                Assert.Contains("DRLEE", Exchange.combImportActivityProvider.Items.Cast(Of String))
+            End Using
+            Dim WriteOff As New ucActivityWriteOff
+            Using TestHost.Host(WriteOff)
+                WriteOff.LoadData()
+            End Using
+            Dim Dashboard As New ucDashboard
+            Using TestHost.Host(Dashboard)
+                Dashboard.LoadData()
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The Exchange module's activation check turns a code made for another key code away, says
+    ''' so, and writes nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub ActivateRefusesAWrongCode()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim Main As New forMain
+            GetType(forMain).GetField("mKeyCode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Main, "506F8-GZ00L-4M526-506U0-VJ7K6")
+            Answers.InputAnswer = "ABCDE-FGHIJ-KLMNO-PQRST-UVWXY"
+            GetType(forMain).GetMethod("butActivate_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {Main.butActivate, EventArgs.Empty})
+            Assert.Equal({"Invalid Activation Code"}, Answers.Messages)
+            Assert.False(gActivated)
+            Assert.Equal(0L, CLng(TestHost.Scalar("Select Count(*) From AddOn Where AddOnType = 'DataExchange'")))
+        End Using
     End Sub
 
 End Class

@@ -5,11 +5,12 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 mkdir -p stubs/build TestResults
 gcc -shared -fPIC -O2 -o stubs/build/libaccessodbc.so stubs/accessodbc.c \
-    -Wl,--no-as-needed "/usr/lib/$(gcc -print-multiarch)/odbc/libsqlite3odbc.so" -ldl
+    -Wl,--no-as-needed "/usr/lib/$(gcc -print-multiarch)/odbc/libsqlite3odbc.so" \
+    -Wl,-rpath,"/usr/lib/$(gcc -print-multiarch)/odbc"
 dotnet build tests/SeltaNia.Tests.vbproj -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
-ODBCSYSINI="$PWD/stubs" MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/bin/Debug/net48/SeltaNia.Tests.dll \
+ODBCSYSINI="$PWD/stubs" MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/out/Debug/net48/SeltaNia.Tests.dll \
     -noappdomain -noshadow -xml TestResults/results.xml || status=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
