@@ -10,7 +10,7 @@ gcc -shared -fPIC -O2 -o stubs/build/libaccessodbc.so stubs/accessodbc.c \
 dotnet build tests/SeltaNia.Tests.vbproj -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
-ODBCSYSINI="$PWD/stubs" MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/out/Debug/net48/SeltaNia.Tests.dll \
+LANG=en_US.UTF-8 ODBCSYSINI="$PWD/stubs" MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/out/Debug/net48/SeltaNia.Tests.dll \
     -noappdomain -noshadow -xml TestResults/results.xml || status=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
