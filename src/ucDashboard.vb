@@ -978,9 +978,11 @@ Public Class ucDashboard
 
                 Case "Clients"
                     ListName = "Client"
+                    gUser.BELNERENDashboardFinancial.FinancialType = FinancialTypes.Clients
 
                 Case "Providers"
                     ListName = "Provider"
+                    gUser.BELNERENDashboardFinancial.FinancialType = FinancialTypes.Providers
 
                 Case Else
                     MsgBox("New Financial Type")

@@ -152,6 +152,10 @@ static char *rewrite(const char *in)
             while (isspace((unsigned char)*c)) c++;
             if (n == 3 && !strncasecmp(p, "Now", 3) && *c != '(' && (p == in || p[-1] != '.'))
                 puts_(&b, "Now()");
+            else if (n == 3 && !strncasecmp(p, "Sum", 3) && *c == '(')
+                puts_(&b, "Total");   /* Jet sums money as Double; SQLite's sum of whole numbers
+                                         is an integer, and the SQLite driver types a computed
+                                         column by its first row's value */
             else if (ddl && n == 8 && !strncasecmp(p, "Currency", 8))
                 puts_(&b, "Numeric");
             else if (ddl && n == 5 && !strncasecmp(p, "Image", 5))
