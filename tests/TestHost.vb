@@ -68,6 +68,10 @@ Friend Class Dialogs
 
     Friend ReadOnly Messages As New List(Of String)
     Friend InputAnswer As String = ""
+    ' Answers any other modal form (a lookup screen, say) when set.
+    Friend OnForm As Action(Of Form) = Nothing
+    ' The button a message box is closed with (Yes, say) when set; otherwise it is just closed.
+    Friend Reply As DialogResult = DialogResult.None
     Private WithEvents mTimer As New Timer With {.Interval = 100}
 
     Friend Sub New()
@@ -80,7 +84,9 @@ Friend Class Dialogs
             Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If Text IsNot Nothing Then
                 Messages.Add(CStr(Text.GetValue(Frm)))
-                Frm.Close()
+                If Reply = DialogResult.None Then Frm.Close() Else Frm.DialogResult = Reply
+            ElseIf OnForm IsNot Nothing Then
+                OnForm(Frm)
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If Box IsNot Nothing Then Box.Text = InputAnswer
