@@ -69,6 +69,8 @@ Friend Class Dialogs
     Friend ReadOnly Messages As New List(Of String)
     Friend InputAnswer As String = ""
     Friend MessageAnswer As DialogResult = DialogResult.Cancel
+    ' Answers any other modal form (a lookup screen, say) when set.
+    Friend OnForm As Action(Of Form) = Nothing
     Private WithEvents mTimer As New Timer With {.Interval = 100}
 
     Friend Sub New()
@@ -82,6 +84,8 @@ Friend Class Dialogs
             If Text IsNot Nothing Then
                 Messages.Add(CStr(Text.GetValue(Frm)))
                 Frm.DialogResult = MessageAnswer
+            ElseIf OnForm IsNot Nothing Then
+                OnForm(Frm)
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If Box IsNot Nothing Then Box.Text = InputAnswer
