@@ -56,7 +56,7 @@ Partial Public Class ucSeltaNia
                         activity.ClientID = Me.tbImportActivityClient.Text
                         ' The client name is stored as separate parts only when the list shows a
                         ' FirstName column; otherwise it is stored as "Last, First" in ClientLast.
-                        If lvActivity.Columns.ContainsKey("FirstName") Then
+                        If lvActivity.Columns.ContainsKey("ClientFirst") Then
                             activity.ClientFirst = people.FirstName
                             activity.ClientMiddle = people.MiddleName
                             activity.ClientLast = people.LastName

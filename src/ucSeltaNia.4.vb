@@ -201,7 +201,7 @@ Partial Public Class ucSeltaNia
             ALRow("Rate") = 0
             ALRow("ItemCount") = 0
             With DEActivity
-                dr = DeterminePricing(CLng(.ClientID), .ActivityID, .ProviderID, .StartTime, .EndTime, CDate(.ActivityDate).DayOfWeek)
+                dr = DeterminePricing(CLng(.ClientID), .ActivityID, .ProviderID, .StartTime, .EndTime, Weekday(CDate(.ActivityDate)))
                 If dr.Item("PriceType") = gePriceType.gprtPerItem Then
                     ' TryParse leaves tcount at 0 for an unparseable amount. The
                     ' Convert.ToDecimal below then throws on the same text, so the activity
@@ -344,8 +344,8 @@ Partial Public Class ucSeltaNia
                     ' False. Whatever reads this value depends on that order.
                     .ActivityImportProvider = Me.combImportActivityDefaultProvider.Text & "|" & Me.tbImportActivityLastRecord.Text & "|" & cbDisableLastRecord.Checked
                 End With
-                Me.tbImportActivityLastRecord.Enabled = Not cbDisableLastRecord.Checked
             End If
+            Me.tbImportActivityLastRecord.Enabled = Not cbDisableLastRecord.Checked
         Catch ex As Exception
             DisplayError(ex, True)
         End Try

@@ -338,7 +338,7 @@ Partial Public Class ucSeltaNia
 
             ' A blank amount becomes 0 so the Contains and arithmetic below always have a value.
             If String.IsNullOrWhiteSpace(DEActivity.ActivityAmount) Then DEActivity.ActivityAmount = CInt(0)
-            If combImportActivityFormat.Text = "BizLog" Then
+            If combImportActivityFormat.Text = "BizLog" AndAlso Not FromUpdate Then
                 If DEActivity.ActivityAmount.Contains(":") Then
                     Pieces = DEActivity.ActivityAmount.Split(":"c)
                     ' BizLog "h:m:s" keeps whole hours only, so "2:30:00" becomes 120. Two pieces
@@ -403,7 +403,7 @@ Partial Public Class ucSeltaNia
                 If Int64.TryParse(DEActivity.ClientID, ClientID) Then People.LoadByID(ClientID)
             ElseIf DEActivity.ClientFirst = "" Then
                 If DEActivity.ClientLast.Contains(", ") Then
-                    Parts = DEActivity.ClientLast.Split(","c)
+                    Parts = DEActivity.ClientLast.Replace(", ", ",").Split(","c)
                     If Parts.Length = 3 Then
                         People.LoadByName(Parts(1), Parts(2), Parts(0))
                     ElseIf Parts.Length = 2 Then

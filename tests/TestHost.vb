@@ -61,13 +61,15 @@ End Module
 
 ''' <summary>
 ''' Answers the program's modal dialogs while a test runs: each message box is recorded in
-''' Messages and closed; an input box gets InputAnswer and OK.
+''' Messages and closed with MessageAnswer (Cancel unless a test sets Yes or No); an input box
+''' gets InputAnswer and OK.
 ''' </summary>
 Friend Class Dialogs
     Implements IDisposable
 
     Friend ReadOnly Messages As New List(Of String)
     Friend InputAnswer As String = ""
+    Friend MessageAnswer As DialogResult = DialogResult.Cancel
     Private WithEvents mTimer As New Timer With {.Interval = 100}
 
     Friend Sub New()
@@ -80,6 +82,7 @@ Friend Class Dialogs
             Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If Text IsNot Nothing Then
                 Messages.Add(CStr(Text.GetValue(Frm)))
+                Frm.DialogResult = MessageAnswer
                 Frm.Close()
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
