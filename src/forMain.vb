@@ -88,7 +88,7 @@ Public Class forMain
 
                 UpdateDB(gDBConnection, gUserID)
                 gUser = New classUser(gDBConnection, gUserID, Nothing)
-                gSettings = New classSettings(gConnectionString, "")
+                gSettings = New classSettings(gConnectionString, gUserID)
                 gBELNERENSettings = New classBELNERENSettings
                 If Me.WindowState = FormWindowState.Normal Then
                     Me.Size = gUser.Customization.FormSize(Me)

@@ -464,6 +464,12 @@ Public Class ucActivityWriteOff
                     ChangesMade = False
                 End If
             Next ThisLvItem
+            If ChangesMade Then
+                LastItem.SubItems("NewMinutes").Text = RunningMinutes
+                LastItem.ForeColor = Color.Blue
+                LastItem.SubItems("NewFee").Text = LastItem.SubItems("Fee").Text
+                ChangeCount = ChangeCount + 1
+            End If
 
             ' The count includes both joined rows and closed anchors.
             If ChangeCount > 0 Then ToolTip1.SetToolTip(lvActivity, "Total Activities = " & CStr(lvActivity.Items.Count) & ", Modified = " & CStr(ChangeCount))

@@ -167,6 +167,16 @@ SELECT printf('6f1d2c3b-0a4e-4b8f-9c21-%012d', n), printf('{6f1d2c3b-0a4e-4b8f-9
   'Session note ' || n, NULL, 1, 0, 0, 0, NULL, 'ADMIN',
   strftime('%Y-%m-%d 09:00:00.000', 'now', 'localtime', -ago || ' days'), act
 FROM d;
+-- Short calls for the write-off (Activity Adjustment), 12 days ago, 15 minutes a unit: Carla Diaz
+-- at 9:00, 9:20, 9:30, 10:00 (5, 4, 8, 3 minutes), Ann Smith alone, Bob Jones partly paid.
+INSERT INTO ActivityLog (GUID, CRWGUID, PeopleID, CareProviderID, ActivityID, ActivityDate,
+  ActivityStarted, ActivityEnded, Units, Rate, Minutes, Price, Fee, Balance, UserID, Active)
+SELECT printf('6f1d2c3b-0a4e-4b8f-9c21-%012d', column1), printf('{6f1d2c3b-0a4e-4b8f-9c21-%012d}', column1),
+  column2, 'DRLEE', '90834', strftime('%Y-%m-%d 00:00:00.000', 'now', 'localtime', '-12 days'),
+  '1899-12-30 ' || column3 || ':00.000', strftime('1899-12-30 %H:%M:00.000', column3, column4 || ' minutes'),
+  1, 15, column4, 35, 35, column5, 'ADMIN', 1
+FROM (VALUES (10, 3, '09:00', 5, 35), (11, 3, '09:20', 4, 35), (12, 3, '09:30', 8, 35),
+  (13, 3, '10:00', 3, 35), (14, 1, '11:00', 5, 35), (15, 2, '09:00', 10, 15));
 INSERT INTO Payment (GUID, ActivityLogGUID, PeopleID, PaymentDate, Payment, WriteOff, Active)
 SELECT printf('7a2e3d4c-1b5f-4c90-8d32-%012d', n), printf('6f1d2c3b-0a4e-4b8f-9c21-%012d', n), p,
   strftime('%Y-%m-%d 00:00:00.000', 'now', 'localtime', -(inv - 5) || ' days'), paid, wo, 1

@@ -30,7 +30,7 @@ Friend Module TestHost
         Assert.True(MyODBC.LogOnServer(gDBConnection, "", gBELNERENPath & "\" & gBELNERENFile, "", "<database-password>", gConnectionString, Nothing, False, False))
         UpdateDB(gDBConnection, gUserID)
         gUser = New classUser(gDBConnection, gUserID, Nothing)
-        gSettings = New classSettings(gConnectionString, "")
+        gSettings = New classSettings(gConnectionString, gUserID)
         gBELNERENSettings = New classBELNERENSettings
         Return Folder
     End Function
