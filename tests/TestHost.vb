@@ -68,6 +68,8 @@ Friend Class Dialogs
 
     Friend ReadOnly Messages As New List(Of String)
     Friend InputAnswer As String = ""
+    ' The button (by its text, e.g. "Yes") that answers message boxes; without one they are closed.
+    Friend MessageAnswer As String = ""
     Private WithEvents mTimer As New Timer With {.Interval = 100}
 
     Friend Sub New()
@@ -80,7 +82,8 @@ Friend Class Dialogs
             Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If Text IsNot Nothing Then
                 Messages.Add(CStr(Text.GetValue(Frm)))
-                Frm.Close()
+                Dim Reply As Button = Frm.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = MessageAnswer)
+                If Reply IsNot Nothing Then Reply.PerformClick() Else Frm.Close()
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If Box IsNot Nothing Then Box.Text = InputAnswer

@@ -1,0 +1,227 @@
+Imports System.Reflection
+Imports SeltaNia
+
+''' <summary>
+''' Activity Adjustment (ucActivityWriteOff) on the demo short calls (stubs/hostdb.sql), all made
+''' 12 days before the database: Carla Diaz (3) at 9:00, 9:20, 9:30, 10:00 for 5, 4, 8 and 3
+''' minutes, Ann Smith (1) once for 5, Bob Jones (2) once for 10 with part of the fee paid; each is
+''' one unit of 15 minutes at 35.
+''' </summary>
+Public Class WriteOffTests
+
+    Private Const Carla As String = "6f1d2c3b-0a4e-4b8f-9c21-0000000000"
+
+    ''' <summary>
+    ''' Shows the screen and loads the calls of that day at 15 minutes a unit, as a user picks them.
+    ''' </summary>
+    Private Shared Function ShowCalls(ByVal ClientID As String) As ucActivityWriteOff
+        Dim WriteOff As New ucActivityWriteOff
+        TestHost.Host(WriteOff)
+        WriteOff.LoadData()
+        WriteOff.rbSelectDates.Checked = True
+        WriteOff.ucdStart.DateValue = Now.AddDays(-12).ToShortDateString
+        WriteOff.ucdEnd.DateValue = Now.AddDays(-12).ToShortDateString
+        WriteOff.tbActivityWORate.Text = "15"
+        WriteOff.tbActivityWOClientFilter.Text = ClientID
+        WriteOff.butRefresh.PerformClick()
+        Return WriteOff
+    End Function
+
+    Private Shared Function Column(ByVal WriteOff As ucActivityWriteOff, ByVal Name As String) As String()
+        Return WriteOff.lvActivity.Items.Cast(Of ListViewItem).Select(Function(i) If(Name = "Client", i.Text, i.SubItems(Name).Text)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Carla's calls: the preview joins 9:20 into 9:00 (9 minutes) and 10:00 into 9:30 (11), the
+    ''' last group of the list too; the save writes them with the batch key and an audit row for
+    ''' each changed field.
+    ''' </summary>
+    <Fact>
+    Public Sub PreviewAndSaveJoinShortCallsWithTheirAuditTrail()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As ucActivityWriteOff = ShowCalls("3")
+            Using WriteOff.FindForm()
+                Assert.Equal({"5", "4", "8", "3"}, Column(WriteOff, "Minutes"))
+                WriteOff.butPreviewChanges.PerformClick()
+                Assert.Equal({"9", "0", "11", "0"}, Column(WriteOff, "NewMinutes"))
+                Assert.Equal({"¤35.00", "0", "¤35.00", "0"}, Column(WriteOff, "NewFee"))
+                Answers.MessageAnswer = "Yes"
+                WriteOff.butSaveChanges.PerformClick()
+            End Using
+            Assert.Equal({"Update Selected Activities?"}, Answers.Messages)
+            Assert.Equal("1 9 35 35,0 0 0 0,1 11 35 35,0 0 0 0", TestHost.Scalar("Select group_concat(Units || ' ' || Minutes || ' ' || Fee || ' ' || Balance) From (Select * From ActivityLog Where GUID Between '" & Carla & "10' And '" & Carla & "13' Order By GUID)"))
+            Assert.Equal("Minutes 8>11", TestHost.Scalar("Select group_concat(Field || ' ' || OriginalValue || '>' || NewValue) From AuditLog Where OwnerGUID = '" & Carla & "12' And Field <> 'ImportBatchKey'"))
+            Assert.Equal("Minutes 3>0,Fee 35>0,Balance 35>0,Units 1>0", TestHost.Scalar("Select group_concat(Field || ' ' || OriginalValue || '>' || NewValue) From AuditLog Where OwnerGUID = '" & Carla & "13' And Field <> 'ImportBatchKey'"))
+            Assert.Equal(4L, CLng(TestHost.Scalar("Select Count(*) From AuditLog Inner Join ActivityLog On ActivityLog.GUID = AuditLog.OwnerGUID Where Field = 'ImportBatchKey' And NewValue = ImportBatchKey And EnteredUserID = 'TestUser'")))
+            Assert.Equal(14L, CLng(TestHost.Scalar("Select Count(*) From AuditLog")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A call whose fee is not its balance (Bob's) comes unchecked and red, and checking it is
+    ''' undone; the short calls come checked.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadChecksOnlyShortCallsWhoseFeeIsStillOwed()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As ucActivityWriteOff = ShowCalls("")
+            Using WriteOff.FindForm()
+                Assert.Equal({"Diaz, Carla(3)", "Diaz, Carla(3)", "Diaz, Carla(3)", "Diaz, Carla(3)", "Jones, Bob(2)", "Smith, Ann(1)"}, Column(WriteOff, "Client"))
+                Assert.Equal({True, True, True, True, False, True}, WriteOff.lvActivity.Items.Cast(Of ListViewItem).Select(Function(i) i.Checked).ToArray())
+                Dim Bob As ListViewItem = WriteOff.lvActivity.Items(4)
+                Assert.Equal(Drawing.Color.Red, Bob.ForeColor)
+                Bob.Checked = True
+                Assert.False(Bob.Checked)
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A call started the timespan or more after its group's first call, a call of another client,
+    ''' and a call at a higher price each start a new group.
+    ''' </summary>
+    <Fact>
+    Public Sub PreviewStartsANewGroupAfterTheTimespanForAnotherClientOrAHigherPrice()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As ucActivityWriteOff = ShowCalls("")
+            Using WriteOff.FindForm()
+                WriteOff.tbActivityWOMins.Text = "25"
+                WriteOff.butPreviewChanges.PerformClick()
+                Assert.Equal({"9", "0", "", "", "", ""}, Column(WriteOff, "NewMinutes"))
+
+                TestHost.Scalar("Update ActivityLog Set Price = 40 Where GUID = '" & Carla & "11'")
+                WriteOff.tbActivityWOMins.Text = "120"
+                WriteOff.butRefresh.PerformClick()
+                WriteOff.butPreviewChanges.PerformClick()
+                Assert.Equal({"", "15", "0", "0", "", ""}, Column(WriteOff, "NewMinutes"))
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Nothing checked, a save answered No, or an empty minutes per unit: the screen says so and
+    ''' writes nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub MistakesAreRefusedAndNothingIsWritten()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As ucActivityWriteOff = ShowCalls("1")
+            Using WriteOff.FindForm()
+                WriteOff.lvActivity.Items(0).Checked = False
+                WriteOff.butPreviewChanges.PerformClick()
+                WriteOff.butSaveChanges.PerformClick()
+                Assert.Equal({"No Activities Checked For Updating", "No Activities Checked For Updating"}, Answers.Messages)
+
+                WriteOff.tbActivityWOClientFilter.Text = "3"
+                WriteOff.butRefresh.PerformClick()
+                WriteOff.butPreviewChanges.PerformClick()
+                Answers.MessageAnswer = "No"
+                WriteOff.butSaveChanges.PerformClick()
+                Assert.Equal("Update Selected Activities?", Answers.Messages(2))
+
+                WriteOff.tbActivityWORate.Text = ""
+                WriteOff.butRefresh.PerformClick()
+                Assert.Contains("Conversion from string """" to type 'Integer' is not valid", Answers.Messages(3))
+                Assert.Empty(WriteOff.lvActivity.Items)
+            End Using
+            Assert.Equal(4, Answers.Messages.Count)
+            Assert.Equal(0L, CLng(TestHost.Scalar("Select Count(*) From AuditLog")))
+            Assert.Equal(0L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog Where ImportBatchKey Is Not Null")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Last Month and This Month fill the dates with the first and last day of that month; a typed
+    ''' client ID shows the client's name, an unknown one empties the filter.
+    ''' </summary>
+    <Fact>
+    Public Sub DateOptionsFillTheMonthAndATypedClientIsLookedUp()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As New ucActivityWriteOff
+            Using TestHost.Host(WriteOff)
+                Dim First As Date = Today.AddDays(1 - Today.Day)
+                WriteOff.rbThisMonth.Checked = True
+                Assert.Equal(First.ToString("MM/dd/yyyy") & " " & First.AddMonths(1).AddDays(-1).ToString("MM/dd/yyyy"), WriteOff.ucdStart.DateValue & " " & WriteOff.ucdEnd.DateValue)
+                WriteOff.rbLastMonth.Checked = True
+                Assert.Equal(First.AddMonths(-1).ToString("MM/dd/yyyy") & " " & First.AddDays(-1).ToString("MM/dd/yyyy"), WriteOff.ucdStart.DateValue & " " & WriteOff.ucdEnd.DateValue)
+
+                Dim Validating As MethodInfo = GetType(ucActivityWriteOff).GetMethod("tbPatientFilter_Validating", BindingFlags.NonPublic Or BindingFlags.Instance)
+                WriteOff.tbActivityWOClientFilter.Text = "3"
+                Validating.Invoke(WriteOff, {WriteOff.tbActivityWOClientFilter, New ComponentModel.CancelEventArgs})
+                Assert.Equal("Carla Diaz", WriteOff.labImportActivityClient.Text)
+                WriteOff.tbActivityWOClientFilter.Text = "99"
+                Validating.Invoke(WriteOff, {WriteOff.tbActivityWOClientFilter, New ComponentModel.CancelEventArgs})
+                Assert.Equal("", WriteOff.tbActivityWOClientFilter.Text & WriteOff.labImportActivityClient.Text)
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HelpExplainsTheMergeRules()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            Dim WriteOff As New ucActivityWriteOff
+            Using TestHost.Host(WriteOff)
+                CType(WriteOff.Controls.Find("butAdjustActivityHelp", True)(0), Button).PerformClick()
+            End Using
+            Assert.Contains("Rules For Determining Merging", Assert.Single(Answers.Messages))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Logs on as forMain does for another user of the same database.
+    ''' </summary>
+    Private Shared Sub LogOn(ByVal UserID As String)
+        gUserID = UserID
+        Using Main As New forMain
+            GetType(forMain).GetMethod("Initialize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, Nothing)
+        End Using
+    End Sub
+
+    Private Shared Function Choices(ByVal WriteOff As ucActivityWriteOff) As String
+        Return WriteOff.splitImportActivityProcess.Panel1.Controls.OfType(Of RadioButton).First(Function(r) r.Checked).Name & " " &
+            WriteOff.tbActivityWORate.Text & " " & WriteOff.tbActivityWOMins.Text & " " & WriteOff.lvActivity.Columns(0).Width
+    End Function
+
+    ''' <summary>
+    ''' The date option, minutes per unit, timespan and column widths one user picks are his on the
+    ''' next start; another user starts from the defaults and keeps his own.
+    ''' </summary>
+    <Fact>
+    Public Sub ChoicesAndColumnLayoutAreKeptPerUser()
+        Using Answers As New Dialogs
+            TestHost.Start("Ann")
+            Dim WriteOff As New ucActivityWriteOff
+            Dim Frm As Form = TestHost.Host(WriteOff)
+            WriteOff.LoadData()
+            WriteOff.rbThisMonth.Checked = True
+            WriteOff.tbActivityWORate.Text = "15"
+            WriteOff.tbActivityWOMins.Text = "90"
+            WriteOff.lvActivity.Columns(0).Width = 200
+            Frm.Close()
+
+            LogOn("Bob")
+            WriteOff = New ucActivityWriteOff
+            Using TestHost.Host(WriteOff)
+                Assert.Equal("rbLastMonth 6 120 130", Choices(WriteOff))
+                WriteOff.tbActivityWORate.Text = "10"
+            End Using
+
+            LogOn("Ann")
+            WriteOff = New ucActivityWriteOff
+            Using TestHost.Host(WriteOff)
+                Assert.Equal("rbThisMonth 15 90 200", Choices(WriteOff))
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+End Class
