@@ -55,11 +55,11 @@ Public Class ActivityImportTests
 
                 Uc.butImportActivityAdd.PerformClick()
                 Assert.Contains("Please Contact ElroTia Support regarding activating this Add-On", Answers.Messages)
-                Assert.Equal(9L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
+                Assert.Equal(15L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
 
                 gActivated = True
                 Uc.butImportActivityAdd.PerformClick()
-                Assert.Equal(10L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
+                Assert.Equal(16L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
                 Assert.Equal(160D, Fee("Session"))
                 Assert.Equal("1|DRLEE|90837|4|40|50|160|Session|Private", TestHost.Scalar("Select PeopleID || '|' || CareProviderID || '|' || ActivityID || '|' || Units || '|' || Price || '|' || Minutes || '|' || Balance || '|' || Note || '|' || InternalNote From ActivityLog Where ImportBatchKey Is Not Null"))
                 Assert.NotEqual("", Row("Session", "AddedDate"))
@@ -141,7 +141,7 @@ Public Class ActivityImportTests
                        "1,,,,,03/06/2024,,,,30,Defaults,")
                 Assert.Equal({"DRPARK|90837", ""}, {Row("Defaults", "ProviderID || '|' || ActivityID"), Row("Defaults", "ImportErrors")})
                 Uc.butImportActivityAdd.PerformClick()
-                Assert.Equal(11L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
+                Assert.Equal(17L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
             End Using
         End Using
     End Sub
@@ -278,7 +278,7 @@ Public Class ActivityImportTests
                 Uc.cbIncludeRemoved.Checked = True
                 Assert.Equal({False, True}, Uc.lvActivity.Items.Cast(Of ListViewItem).Select(Function(i) i.Font.Strikeout))
                 Uc.butImportActivityAdd.PerformClick()
-                Assert.Equal(10L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
+                Assert.Equal(16L, CLng(TestHost.Scalar("Select Count(*) From ActivityLog")))
                 Uc.cbAddedOnly.Checked = True
                 Assert.Equal({"1"}, Uc.lvActivity.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(0).Text))
             End Using

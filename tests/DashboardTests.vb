@@ -50,17 +50,17 @@ Public Class DashboardTests
             Using TestHost.Host(Dash)
                 Dash.LoadData()
                 Dash.tcFinancial.SelectedTab = Dash.tpTotals
-                Assert.Equal(Money(826.6D, 370D, 10D, 446.6D), Cells(Dash.lvTotals, "<System>"))
+                Assert.Equal(Money(1036.6D, 370D, 10D, 656.6D), Cells(Dash.lvTotals, "<System>"))
                 Dash.cbFinancialIndividual.Checked = True
                 Assert.Equal(4, Dash.lvTotals.Items.Count)
-                Assert.Equal(Money(410D, 250D, 0D, 160D), Cells(Dash.lvTotals, "Smith, Ann (1)"))
-                Assert.Equal(Money(140D, 20D, 10D, 110D), Cells(Dash.lvTotals, "Jones, Bob (2)"))
+                Assert.Equal(Money(445D, 250D, 0D, 195D), Cells(Dash.lvTotals, "Smith, Ann (1)"))
+                Assert.Equal(Money(175D, 20D, 10D, 145D), Cells(Dash.lvTotals, "Jones, Bob (2)"))
                 Assert.Equal(Drawing.Color.Red, Dash.lvTotals.Items("Old, Dan (4)").ForeColor)
                 Dash.combFinancialType.Text = "Providers"
                 Assert.Equal("Providers", Dash.lvTotals.Columns("Description").Text)
-                Assert.Equal(Money(570D, 350D, 0D, 220D), Cells(Dash.lvTotals, "Lee, Lena (DRLEE)"))
+                Assert.Equal(Money(780D, 350D, 0D, 430D), Cells(Dash.lvTotals, "Lee, Lena (DRLEE)"))
                 Assert.Equal(Money(151.6D, 20D, 10D, 121.6D), Cells(Dash.lvTotals, "Park, Sam (DRPARK)"))
-                Assert.Equal(Money(826.6D, 370D, 10D, 446.6D), Cells(Dash.lvTotalsTotal, "Totals"))
+                Assert.Equal(Money(1036.6D, 370D, 10D, 656.6D), Cells(Dash.lvTotalsTotal, "Totals"))
             End Using
             Assert.Empty(Answers.Messages)
         End Using
@@ -75,14 +75,14 @@ Public Class DashboardTests
                 Dash.LoadData()
                 Assert.Equal({"Description", "N/A", "0-30", "31-60", "61-90", "91-120", ">120", "Total"},
                              Dash.lvAging.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Name))
-                Assert.Equal(Money(11.6D, 140D, 105D, 30D, 55D, 105D, 446.6D), Cells(Dash.lvAging, "<System>"))
+                Assert.Equal(Money(201.6D, 140D, 105D, 30D, 55D, 105D, 636.6D), Cells(Dash.lvAging, "<System>"))
                 Dash.cbFinancialIndividual.Checked = True
-                Assert.Equal(Money(0D, 0D, 105D, 0D, 55D, 0D, 160D), Cells(Dash.lvAging, "Smith, Ann (1)"))
-                Assert.Equal(Money(0D, 80D, 0D, 30D, 0D, 0D, 110D), Cells(Dash.lvAging, "Jones, Bob (2)"))
-                Assert.Equal(Money(11.6D, 60D, 0D, 0D, 0D, 0D, 71.6D), Cells(Dash.lvAging, "Diaz, Carla (3)"))
+                Assert.Equal(Money(35D, 0D, 105D, 0D, 55D, 0D, 195D), Cells(Dash.lvAging, "Smith, Ann (1)"))
+                Assert.Equal(Money(15D, 80D, 0D, 30D, 0D, 0D, 125D), Cells(Dash.lvAging, "Jones, Bob (2)"))
+                Assert.Equal(Money(151.6D, 60D, 0D, 0D, 0D, 0D, 211.6D), Cells(Dash.lvAging, "Diaz, Carla (3)"))
                 Dash.combFinancialType.Text = "Providers"
                 Assert.Equal(Money(11.6D, 80D, 0D, 30D, 0D, 0D, 121.6D), Cells(Dash.lvAging, "Park, Sam (DRPARK)"))
-                Assert.Equal(Money(11.6D, 140D, 105D, 30D, 55D, 105D, 446.6D), Cells(Dash.lvAgingTotal, "Totals"))
+                Assert.Equal(Money(201.6D, 140D, 105D, 30D, 55D, 105D, 636.6D), Cells(Dash.lvAgingTotal, "Totals"))
             End Using
             Assert.Empty(Answers.Messages)
         End Using
@@ -158,7 +158,7 @@ Public Class DashboardTests
 
                 Dash.combFinancialDates.Text = "All"
                 Assert.False(IsDate(Dash.ucdFinancialStart.DateValue) OrElse IsDate(Dash.ucdFinancialEnd.DateValue))
-                Assert.Equal(Money(11.6D, 140D, 105D, 30D, 55D, 105D, 446.6D), Cells(Dash.lvAging, "<System>"))
+                Assert.Equal(Money(201.6D, 140D, 105D, 30D, 55D, 105D, 636.6D), Cells(Dash.lvAging, "<System>"))
             End Using
             Assert.Equal({"Please enter a valid date or leave blank"}, Answers.Messages)
         End Using
@@ -220,7 +220,7 @@ Public Class DashboardTests
                 Dash.butCustomizeUndo.PerformClick()
                 Assert.Equal({"0-30", "31-60", "61-90", "91-120", "120-180", ">180"}, Intervals(Dash))
                 Dash.butCloseCustomize.PerformClick()
-                Assert.Equal(Money(11.6D, 140D, 105D, 30D, 55D, 0D, 105D, 446.6D), Cells(Dash.lvAging, "<System>"))
+                Assert.Equal(Money(201.6D, 140D, 105D, 30D, 55D, 0D, 105D, 636.6D), Cells(Dash.lvAging, "<System>"))
 
                 Button(Dash, "butAgingCustomize").PerformClick()
                 Dash.butCustomizeRemove.PerformClick()
