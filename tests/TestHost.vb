@@ -61,13 +61,15 @@ End Module
 
 ''' <summary>
 ''' Answers the program's modal dialogs while a test runs: each message box is recorded in
-''' Messages and closed; an input box gets InputAnswer and OK.
+''' Messages and closed, or answered with its button named MsgBoxAnswer (e.g. "Yes"); an input
+''' box gets InputAnswer and OK.
 ''' </summary>
 Friend Class Dialogs
     Implements IDisposable
 
     Friend ReadOnly Messages As New List(Of String)
     Friend InputAnswer As String = ""
+    Friend MsgBoxAnswer As String = ""
     Private WithEvents mTimer As New Timer With {.Interval = 100}
 
     Friend Sub New()
@@ -80,7 +82,8 @@ Friend Class Dialogs
             Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If Text IsNot Nothing Then
                 Messages.Add(CStr(Text.GetValue(Frm)))
-                Frm.Close()
+                Dim Answer As Button = Frm.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = MsgBoxAnswer)
+                If Answer IsNot Nothing Then Answer.PerformClick() Else Frm.Close()
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If Box IsNot Nothing Then Box.Text = InputAnswer
