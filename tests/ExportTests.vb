@@ -118,6 +118,7 @@ Public Class ExportTests
             End Using
             Assert.Equal(4, Answers.Messages.Count)
             Assert.Empty(Directory.GetFiles(Folder, "*.csv"))
+            Assert.Equal(4L, CLng(TestHost.Scalar("Select Count(*) From NetUserSetting Where Name Like 'ExportFormat%' And TextValue = 'CSV (Generic)'")))
 
             Dim Owner As String = gUserID
             For Each UserID As String In {Owner, "OtherUser"}
@@ -126,7 +127,6 @@ Public Class ExportTests
                 For Each Page As TabPage In Again.tcExport.TabPages
                     Assert.All(Page.Controls.OfType(Of CheckBox)(), Sub(c) Assert.Equal(UserID = Owner, c.Checked))
                     Assert.Equal(UserID = Owner, Page.Controls.OfType(Of TextBox)().Single().Text = Folder)
-                    Assert.Equal("CSV (Generic)", Page.Controls.OfType(Of ComboBox)().First(Function(c) c.Name.StartsWith("combExportFormat")).Text)
                 Next
             Next
         End Using
