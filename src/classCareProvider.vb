@@ -58,7 +58,7 @@ Public Class classCareProvider
             End If
 
             LookupConfigure(Columns)
-            aLookupScreen = New forLookup(gConnectionString, SQLFrom, SQLWhere, Columns, LoadAll, False, "")
+            aLookupScreen = New forLookup(gConnectionString, SQLFrom, SQLWhere, Columns, "", LoadAll, "")
             aLookupScreen.Text = "Lookup Provider"
             aLookupScreen.butNew.Visible = AllowNew
             aLookupScreen.combSelectField.Text = DefaultField

@@ -338,6 +338,7 @@ Public Class classListViewCtrlSetup
                 ' With nothing disabled, the user's rows are deleted and the default rows are
                 ' loaded in their place.
                 If NewColCollection.Count = 0 Then
+                    GetFirst()
                     MyBase.DeleteAll()
                     LoadAll(TempListControl, "")
                 Else

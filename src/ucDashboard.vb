@@ -824,7 +824,7 @@ Public Class ucDashboard
             ElseIf combFinancialType.Text = "Providers" Then
                 ProviderCls = New classCareProvider(gDBConnection)
 
-                LookupText = ProviderCls.Lookup(False, "LastName", True)
+                LookupText = ProviderCls.Lookup(False, "Name", True)
                 If Not String.IsNullOrWhiteSpace(LookupText) Then
                     ProviderCls.LoadByID(LookupText)
 
