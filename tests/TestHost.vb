@@ -84,7 +84,7 @@ Friend Class Dialogs
             Else
                 Dim Box As TextBox = Frm.Controls.OfType(Of TextBox)().FirstOrDefault()
                 If Box IsNot Nothing Then Box.Text = InputAnswer
-                Frm.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                Frm.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "OK")?.PerformClick()
             End If
         Next
     End Sub
