@@ -36,12 +36,17 @@ Friend Module TestHost
     End Function
 
     ''' <summary>
-    ''' The first column of the first row that SqlStr selects from the test database.
+    ''' The first column of the first row that SqlStr selects from the test database, with Values
+    ''' for its ? parameters in order.
     ''' </summary>
-    Friend Function Scalar(ByVal SqlStr As String) As Object
+    Friend Function Scalar(ByVal SqlStr As String, ByVal ParamArray Values() As Object) As Object
         Using Conn As New Odbc.OdbcConnection(gConnectionString)
             Conn.Open()
-            Return New Odbc.OdbcCommand(SqlStr, Conn).ExecuteScalar()
+            Dim Cmd As New Odbc.OdbcCommand(SqlStr, Conn)
+            For Each Value As Object In Values
+                Cmd.Parameters.AddWithValue("", Value)
+            Next
+            Return Cmd.ExecuteScalar()
         End Using
     End Function
 

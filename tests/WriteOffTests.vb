@@ -14,13 +14,13 @@ Public Class WriteOffTests
     ''' <summary>
     ''' Shows the screen and loads the calls of that day at 15 minutes a unit, as a user picks them.
     ''' </summary>
-    Private Shared Function ShowCalls(ByVal ClientID As String) As ucActivityWriteOff
+    Private Shared Function ShowCalls(ByVal ClientID As String, Optional ByVal Days As Integer = 1) As ucActivityWriteOff
         Dim WriteOff As New ucActivityWriteOff
         TestHost.Host(WriteOff)
         WriteOff.LoadData()
         WriteOff.rbSelectDates.Checked = True
         WriteOff.ucdStart.DateValue = Now.AddDays(-12).ToShortDateString
-        WriteOff.ucdEnd.DateValue = Now.AddDays(-12).ToShortDateString
+        WriteOff.ucdEnd.DateValue = Now.AddDays(Days - 13).ToShortDateString
         WriteOff.tbActivityWORate.Text = "15"
         WriteOff.tbActivityWOClientFilter.Text = ClientID
         WriteOff.butRefresh.PerformClick()
@@ -98,6 +98,34 @@ Public Class WriteOffTests
                 WriteOff.butRefresh.PerformClick()
                 WriteOff.butPreviewChanges.PerformClick()
                 Assert.Equal({"", "15", "0", "0", "", ""}, Column(WriteOff, "NewMinutes"))
+            End Using
+            Assert.Empty(Answers.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Beside the demo calls, on the next day: Ann at 8:00, 8:30, 9:10, 9:40 (6, 5, 7, 3 minutes), Carla
+    ''' at 10:00, 10:10, 10:20 (5, 5, 4) and six full hours of Bob's, 19 rows in all. Each client's
+    ''' calls stay in date and start-time order, so the preview joins each into the earlier one.
+    ''' </summary>
+    <Fact>
+    Public Sub PreviewOfMoreThanSixteenRowsJoinsEachClientsCallsInTimeOrder()
+        Using Answers As New Dialogs
+            TestHost.Start()
+            For Each DemoCall As String In {"20 1 08:00 6", "21 1 08:30 5", "22 1 09:10 7", "23 1 09:40 3", "24 3 10:00 5", "25 3 10:10 5", "26 3 10:20 4",
+                                            "27 2 13:00 60", "28 2 14:00 60", "29 2 15:00 60", "30 2 16:00 60", "31 2 17:00 60", "32 2 18:00 60"}
+                Dim Fields() As String = DemoCall.Split(" "c)
+                TestHost.Scalar("Insert Into ActivityLog (GUID, PeopleID, CareProviderID, ActivityID, ActivityDate, ActivityStarted, Units, Rate, Minutes, Price, Fee, Balance, Active) " &
+                                "Values (?, ?, 'DRLEE', '90834', ?, ?, 1, 15, ?, 35, 35, 35, 1)", Carla & Fields(0), CInt(Fields(1)),
+                                Now.AddDays(-11).ToString("yyyy-MM-dd 00:00:00.000"), "1899-12-30 " & Fields(2) & ":00.000", CInt(Fields(3)))
+            Next
+            Dim WriteOff As ucActivityWriteOff = ShowCalls("", 2)
+            Using WriteOff.FindForm()
+                Assert.Equal(19, WriteOff.lvActivity.Items.Count)
+                WriteOff.butPreviewChanges.PerformClick()
+                Dim Rows() As String = WriteOff.lvActivity.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems("ActivityStarted").Text & " " & i.SubItems("NewMinutes").Text).ToArray()
+                Assert.Equal({"09:00 9", "09:20 0", "09:30 11", "10:00 0", "10:00 14", "10:10 0", "10:20 0"}, Rows.Take(7))
+                Assert.Equal({"11:00 ", "08:00 11", "08:30 0", "09:10 10", "09:40 0"}, Rows.Skip(14))
             End Using
             Assert.Empty(Answers.Messages)
         End Using
