@@ -92,7 +92,11 @@ Public Class forMain
                 gBELNERENSettings = New classBELNERENSettings
                 If Me.WindowState = FormWindowState.Normal Then
                     Me.Size = gUser.Customization.FormSize(Me)
+                    ' Centred first, for a first start with no stored location; then Manual, as
+                    ' Mono would centre the form again after Load.
+                    Me.CenterToScreen()
                     Me.Location = New System.Drawing.Point(gUser.Customization.WindowX, gUser.Customization.WindowY)
+                    Me.StartPosition = FormStartPosition.Manual
                 End If
             End If
             Select Case mUtilityType
