@@ -1,8 +1,10 @@
 Namespace MyCSharp
     ''' <summary>
     ''' The folder picker behind DotNetUtils.SelectFolder. Path holds the starting folder before
-    ''' ShowDialog and the chosen one after it; a cancelled dialog leaves Path as it was. With
-    ''' AcceptFiles a file may be chosen too, and Path is then that file.
+    ''' ShowDialog and the chosen one after it; a cancelled dialog leaves Path blank. A starting
+    ''' folder that does not exist, such as SelectFolder's "17" (SpecialFolder.MyComputer), opens the
+    ''' dialog at the top of the folder tree. With AcceptFiles a file may be chosen too, and Path is
+    ''' then that file.
     ''' </summary>
     Friend Class OpenFolder
         Implements IDisposable
@@ -13,6 +15,7 @@ Namespace MyCSharp
         Public Property Title As String = ""
 
         Public Function ShowDialog() As DialogResult
+            If Not IO.Directory.Exists(Path) Then Path = ""
             If AcceptFiles Then
                 Using Dlg As New OpenFileDialog
                     Dlg.Title = Title
@@ -30,6 +33,7 @@ Namespace MyCSharp
                     If ShowDialog = DialogResult.OK Then Path = Dlg.SelectedPath
                 End Using
             End If
+            If ShowDialog <> DialogResult.OK Then Path = ""
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
