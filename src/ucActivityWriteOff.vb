@@ -142,8 +142,9 @@ Public Class ucActivityWriteOff
             Call mLvCtrlActivityCls.LoadAll(MyListViewControl.ActivityWriteOff, gUserID) 'this adds collumns to the listview itself
 
             Call mLvCtrlActivityCls.SetupLVCtrl(lvActivity, cmsLVActivity, AddressOf tsmiCustomizeActivity_Click)
-            ' The rows keep their loaded order (client, date, start time) that the preview walks; no
-            ' sorter, which drops it (Mono's sort keeps equal rows in order only up to 16 rows).
+            ' The rows keep the order they are loaded in (client, date, start time), which the preview
+            ' walks. None also drops the sorter: Mono's sort keeps one client's rows in order only up
+            ' to 16 rows.
             lvActivity.Sorting = SortOrder.None
 
             'setup check boxes for listview
