@@ -1651,10 +1651,10 @@ Public Class ucDashboard
                                     lvIntervals.Items.Count - 1
                                 Intervals = lvIntervals.Items.Item(i - 1).Text.Split("-"c)
 
-                                ' The last item always becomes open-ended, one above the previous
+                                ' The last item always becomes open-ended from the previous
                                 ' item's end.
                                 If i = lvIntervals.Items.Count - 1 Then
-                                    lvIntervals.Items.Item(i).Text = ">" & (Val(Intervals(1)) + 1)
+                                    lvIntervals.Items.Item(i).Text = ">" & Val(Intervals(1))
 
                                 Else
                                     lvIntervals.Items.Item(i).Text =

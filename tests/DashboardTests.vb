@@ -185,7 +185,7 @@ Public Class DashboardTests
                 Assert.Equal({"0-30", "31-60", "61-90", "91-120", "121-180", ">180"}, Intervals(Dash))
                 Assert.True(EndingDay(Dash, "31-60", "20"))
                 Assert.False(EndingDay(Dash, "31-60", "45"))
-                Assert.Equal({"0-30", "31-45", "46-60", "61-75", "76-90", ">91"}, Intervals(Dash))
+                Assert.Equal({"0-30", "31-45", "46-60", "61-75", "76-90", ">90"}, Intervals(Dash))
                 Assert.False(EndingDay(Dash, "46-60", ""))
                 Assert.Equal({"0-30", "31-45", ">45"}, Intervals(Dash))
             End Using
