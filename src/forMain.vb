@@ -8,8 +8,8 @@ Public Class forMain
     Private mucActivityWO As ucActivityWriteOff = Nothing
     Private mucDashboard As ucDashboard = Nothing
     Private mKeyCode As String = ""
-    Private mUtilityType As UtililityType = UtililityType.None
-    Enum UtililityType
+    Private mUtilityType As UtilityType = UtilityType.None
+    Enum UtilityType
         Exchange
         ActivityAdjustment
         Dashboard
@@ -28,21 +28,21 @@ Public Class forMain
                 gUserID = "DemoUser"
                 gActivated = True
                 mKeyCode = "506F8-GZ00L-4M526-506U0-VJ7K6"
-                mUtilityType = UtililityType.Exchange
+                mUtilityType = UtilityType.Exchange
             ElseIf My.Application.CommandLineArgs.Count = 6 Then
                 gUserID = My.Application.CommandLineArgs(0)
                 gBELNERENPath = My.Application.CommandLineArgs(1)
                 gBELNERENFile = My.Application.CommandLineArgs(2)
                 gBELNERENName = My.Application.CommandLineArgs(3)
                 gActivated = True
-                mUtilityType = CInt([Enum].Parse(GetType(UtililityType), My.Application.CommandLineArgs(5), True))
+                mUtilityType = CInt([Enum].Parse(GetType(UtilityType), My.Application.CommandLineArgs(5), True))
             ElseIf My.Application.CommandLineArgs.Count = 5 Then
                 gUserID = My.Application.CommandLineArgs(0)
                 gBELNERENPath = My.Application.CommandLineArgs(1)
                 gBELNERENFile = My.Application.CommandLineArgs(2)
                 gBELNERENName = My.Application.CommandLineArgs(3)
                 gActivated = True
-                mUtilityType = UtililityType.Exchange
+                mUtilityType = UtilityType.Exchange
             End If
             gCommonDocsFolder = SeltaNia.MyUtils.DotNetUtils.GetCommonDocsFolder("")
             If gUserID = "" Then
@@ -99,7 +99,7 @@ Public Class forMain
                 End If
             End If
             Select Case mUtilityType
-                Case UtililityType.Exchange
+                Case UtilityType.Exchange
                     gMsgTitle = "BELNEREN Data Exchange"
                     Me.Text = "BELNEREN Data Exchange" & strTitleVersion
                     If Debugger.IsAttached = False AndAlso My.Application.CommandLineArgs(4) <> "1" Then
@@ -111,7 +111,7 @@ Public Class forMain
                     splitMain.Panel2.Controls.Add(mucExchange)
                     splitMain.Panel1Collapsed = gActivated
                     mucExchange.LoadData()
-                Case UtililityType.ActivityAdjustment
+                Case UtilityType.ActivityAdjustment
                     gMsgTitle = "BELNEREN Activity Adjustment"
                     Me.Text = "BELNEREN Activity Adjustment" & strTitleVersion
                     mucActivityWO = New ucActivityWriteOff()
@@ -119,7 +119,7 @@ Public Class forMain
                     splitMain.Panel2.Controls.Add(mucActivityWO)
                     splitMain.Panel1Collapsed = True
                     mucActivityWO.LoadData()
-                Case UtililityType.Dashboard
+                Case UtilityType.Dashboard
                     gMsgTitle = "BELNEREN Dashboard"
                     Me.Text = "BELNEREN Dashboard" & strTitleVersion
                     mucDashboard = New ucDashboard()
