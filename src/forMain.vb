@@ -57,7 +57,7 @@ Public Class forMain
         End Try
     End Sub
 
-    Private Sub forMe_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub forMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             With gUser
                 If Me.WindowState <> FormWindowState.Minimized Then

@@ -58,7 +58,7 @@ Public Class StartTests
     Public Sub CloseKeepsNoMinimizedSizeAndNeedsNoUser()
         Using Answers As New Dialogs
             TestHost.Start()
-            Dim Closing As Reflection.MethodInfo = GetType(forMain).GetMethod("forMe_FormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim Closing As Reflection.MethodInfo = GetType(forMain).GetMethod("forMain_FormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim Main As New forMain With {.WindowState = FormWindowState.Minimized}
             Closing.Invoke(Main, {Main, New FormClosingEventArgs(CloseReason.UserClosing, False)})
             Assert.Equal(0L, CLng(TestHost.Scalar("Select Count(*) From NetUserSetting Where Name = 'forMain-Size'")))
