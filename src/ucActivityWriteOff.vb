@@ -39,7 +39,7 @@ Public Class ucActivityWriteOff
     ''' Column layout is written back only when the user resized or reordered a column since the
     ''' last save.
     ''' </summary>
-    Private Sub ucSeltaNia_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub ucActivityWriteOff_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         If mUpdateLVActivity Then
             Call classListViewCtrlSetup.UpdateUsersSettings(gDBConnection, lvActivity, MyListViewControl.ActivityWriteOff, cmsLVActivity, gUserID)
             mUpdateLVActivity = False

@@ -55,7 +55,7 @@ Public Class ucDashboard
     ''' The aging layout is saved under the format name and the totals layout under the user ID,
     ''' matching how each was loaded.
     ''' </summary>
-    Private Sub ucSeltaNia_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub ucDashboard_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         mLvCtrlAgingCls.UpdateUsersSettings(Controls, combAgingFormat.Text)
         mLvCtrlTotalsCls.UpdateUsersSettings(Controls, gUserID)
 

@@ -249,7 +249,7 @@ Public Class DashboardTests
                 Dash.combFinancialType.Text = "Providers"
                 Dash.combFinancialDates.Text = "Last Year"
                 Dash.lvTotals.Columns("Fees").Width = 150
-                Raise(Dash, "ucSeltaNia_Validating", Dash, New CancelEventArgs)
+                Raise(Dash, "ucDashboard_Validating", Dash, New CancelEventArgs)
             End Using
             For Each User As String In {"TestUser", "OtherUser"}
                 gUserID = User
