@@ -495,7 +495,7 @@ Public Class ucActivityWriteOff
     ''' Val reads only a leading number, so text without one gives 0; when no person with a positive
     ''' ID comes back, the box and name label are cleared.
     ''' </summary>
-    Private Sub tbPatientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbActivityWOClientFilter.Validating
+    Private Sub tbActivityWOClientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbActivityWOClientFilter.Validating
         Dim PeopleCls As classPeople = Nothing
         Dim ID As Long = 0
         Try

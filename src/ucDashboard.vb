@@ -751,7 +751,7 @@ Public Class ucDashboard
     ''' <summary>
     ''' Text and label are cleared first, so an ID that matches nothing leaves both empty.
     ''' </summary>
-    Private Sub tbPatientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbFinancialLkup.Validating
+    Private Sub tbFinancialLkup_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbFinancialLkup.Validating
         Dim LookupText As String = ""
         Dim PayerCls As classPeople = Nothing
         Dim ProviderCls As classCareProvider = Nothing

@@ -102,11 +102,11 @@ Public Class DashboardTests
                 Dash.tcFinancial.SelectedTab = Dash.tpTotals
                 Dash.rbFinancialSelected.Checked = True
                 Dash.tbFinancialLkup.Text = "3"
-                Raise(Dash, "tbPatientFilter_Validating", Dash.tbFinancialLkup, New CancelEventArgs)
+                Raise(Dash, "tbFinancialLkup_Validating", Dash.tbFinancialLkup, New CancelEventArgs)
                 Assert.Equal("Carla Diaz", Dash.labFinancialLkup.Text)
                 Assert.Equal({"Diaz, Carla (3)"}, Dash.lvTotals.Items.Cast(Of ListViewItem)().Select(Function(i) i.Name))
                 Dash.tbFinancialLkup.Text = "99"
-                Raise(Dash, "tbPatientFilter_Validating", Dash.tbFinancialLkup, New CancelEventArgs)
+                Raise(Dash, "tbFinancialLkup_Validating", Dash.tbFinancialLkup, New CancelEventArgs)
                 Assert.Equal("", Dash.tbFinancialLkup.Text & Dash.labFinancialLkup.Text)
 
                 Dash.combFinancialType.Text = "Providers"

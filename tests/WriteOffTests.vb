@@ -180,7 +180,7 @@ Public Class WriteOffTests
                 WriteOff.rbLastMonth.Checked = True
                 Assert.Equal(First.AddMonths(-1).ToString("MM/dd/yyyy") & " " & First.AddDays(-1).ToString("MM/dd/yyyy"), WriteOff.ucdStart.DateValue & " " & WriteOff.ucdEnd.DateValue)
 
-                Dim Validating As MethodInfo = GetType(ucActivityWriteOff).GetMethod("tbPatientFilter_Validating", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim Validating As MethodInfo = GetType(ucActivityWriteOff).GetMethod("tbActivityWOClientFilter_Validating", BindingFlags.NonPublic Or BindingFlags.Instance)
                 WriteOff.tbActivityWOClientFilter.Text = "3"
                 Validating.Invoke(WriteOff, {WriteOff.tbActivityWOClientFilter, New ComponentModel.CancelEventArgs})
                 Assert.Equal("Carla Diaz", WriteOff.labImportActivityClient.Text)
