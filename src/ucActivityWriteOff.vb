@@ -187,14 +187,14 @@ Public Class ucActivityWriteOff
                 If mCancel Then Exit Do
                 System.Windows.Forms.Application.DoEvents()
 
-                ' The array grows by one before each AddTolvMain call, which fills the last slot.
+                ' The array grows by one before each AddTolvActivity call, which fills the last slot.
                 If ItemArray Is Nothing Then
                     ReDim ItemArray(0)
                 Else
                     ReDim Preserve ItemArray(ItemArray.Length)
                 End If
 
-                Call AddTolvMain(mActivityLogCls, False, ItemArray)
+                Call AddTolvActivity(mActivityLogCls, False, ItemArray)
 
                 ' Rows are added in bulk; past 100000 pending rows they are flushed into the list
                 ' and a new array is started.
@@ -226,7 +226,7 @@ Public Class ucActivityWriteOff
     ''' Adds or updates one row keyed by UniqueID. With ItemArray Nothing the row goes straight into
     ''' the list; otherwise it is stored in the array's last slot for the caller to add.
     ''' </summary>
-    Public Sub AddTolvMain(ByVal ActivityCls As classActivityLog_List, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
+    Public Sub AddTolvActivity(ByVal ActivityCls As classActivityLog_List, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
         Dim lvItem As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim FirstColumnName As String = lvActivity.Columns(0).Name
