@@ -202,7 +202,7 @@ Public Class ucSelectionValue
 
     End Sub
 
-    Private Sub ucDate_DateChanged(ByVal Sender As ucDate, ByVal e As EventArgs) Handles ucdValue.DateChanged
+    Private Sub ucdValue_DateChanged(ByVal Sender As ucDate, ByVal e As EventArgs) Handles ucdValue.DateChanged
         RaiseEvent ValueChanged(Me, Nothing)
     End Sub
 
