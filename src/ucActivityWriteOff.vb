@@ -135,7 +135,6 @@ Public Class ucActivityWriteOff
 
 
     Private Sub SetuplvActivity()
-        Dim TempCol As ColumnHeader = Nothing
         Try
             mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
@@ -230,7 +229,6 @@ Public Class ucActivityWriteOff
         Dim lvItem As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim FirstColumnName As String = lvActivity.Columns(0).Name
-        Dim x As Integer = 0
 
 
         Try

@@ -247,7 +247,6 @@ Public Class ucDashboard
     ''' header and no menu, so it lines up under lvAging.
     ''' </summary>
     Private Sub SetuplvAging()
-        Dim Col As ColumnHeader = Nothing
 
         Try
 
@@ -277,7 +276,6 @@ Public Class ucDashboard
     ''' The Totals layout is keyed by the user ID, not by a format name.
     ''' </summary>
     Private Sub SetuplvTotals()
-        Dim Col As ColumnHeader = Nothing
 
         Try
             mLvCtrlTotalsCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -462,7 +460,6 @@ Public Class ucDashboard
         Dim lvi As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim DescriptionText As String = LVCtrl.Columns(0).Name
-        Dim Index As Integer = 0
 
         Try
 
@@ -668,7 +665,6 @@ Public Class ucDashboard
         Dim lvi As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim DescriptionText As String = LVCtrl.Columns(0).Name
-        Dim Index As Integer = 0
 
         Try
 
