@@ -1504,7 +1504,6 @@ Public Class ucDashboard
     ''' </summary>
     Private Function SaveDataCustomize() As Boolean
         Dim Count As Integer = 0
-        Dim Success As Boolean = False
 
         Try
 
@@ -1528,9 +1527,7 @@ Public Class ucDashboard
 
             End With
 
-            Success = True
-
-            Return Success
+            Return True
 
         Catch ex As Exception
             Throw

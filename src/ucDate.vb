@@ -23,11 +23,9 @@ Public Class ucDate
             ' value unchanged.
             If IsDate(Value) Then
 
-                Dim dtmDueDate As Date = CDate(Value)
-
                 ' Reformatting to MM/dd/yyyy fills the 00/00/0000 mask exactly; single-digit
                 ' months and days gain a leading zero.
-                mtbDate.Text = Format(dtmDueDate, "MM/dd/yyyy")
+                mtbDate.Text = Format(CDate(Value), "MM/dd/yyyy")
                 If IsDate(mtbDate.Text) Then dtpDate.Text = mtbDate.Text
 
             Else
