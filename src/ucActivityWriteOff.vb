@@ -369,8 +369,8 @@ Public Class ucActivityWriteOff
             Dim ThisDateTime As DateTime
             Dim RunningMinutes As Integer = 0
             Dim ThisMin As Integer = 0
-            Dim LastClient As String = ("")
-            Dim ThisClient As String = ("")
+            Dim LastClient As String = ""
+            Dim ThisClient As String = ""
             Dim ChangesMade As Boolean = False
             Dim ChangeCount As Long = 0
             Dim ThisBalance As Decimal = Nothing
@@ -574,13 +574,13 @@ Public Class ucActivityWriteOff
                     ' so saving again does nothing until another preview.
                     If ThisLvItem.ForeColor = Color.Blue Then
                         'LoadByUID adds imported activity data
-                        ActivityCls.LoadByUID(CStr(ThisLvItem.Name))
+                        ActivityCls.LoadByUID(ThisLvItem.Name)
 
                         'data written to users locale is saved to database here
                         ThisMin = CInt(ThisLvItem.SubItems("NewMinutes").Text)
                         OldMinutes = CInt(ThisLvItem.SubItems("Minutes").Text)
-                        OldPrice = (ActivityCls.Fee)
-                        OldBalance = (ActivityCls.Balance)
+                        OldPrice = ActivityCls.Fee
+                        OldBalance = ActivityCls.Balance
                         ActivityCls.Minutes = ThisMin
                         ' NewMinutes 0 marks a joined row, whose fee, balance and units are
                         ' cleared; anchor rows only get the group's total minutes.
@@ -593,12 +593,12 @@ Public Class ucActivityWriteOff
                         ActivityCls.Save()
                         ' Audit records use the same transaction, so they commit or roll back with
                         ' the activity rows.
-                        Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Minutes", eAuditTrailDataType.Integer, "Modified", OldMinutes, ThisMin, "BELNEREN Activity Adjustment", objtrans)
-                        Call AddAuditRecord(CStr(ActivityCls.UniqueID), "ImportBatchKey", eAuditTrailDataType.String, "Modified", "", ThisBatchKey, "BELNEREN Activity Adjustment", objtrans)
+                        Call AddAuditRecord(ActivityCls.UniqueID, "Minutes", eAuditTrailDataType.Integer, "Modified", OldMinutes, ThisMin, "BELNEREN Activity Adjustment", objtrans)
+                        Call AddAuditRecord(ActivityCls.UniqueID, "ImportBatchKey", eAuditTrailDataType.String, "Modified", "", ThisBatchKey, "BELNEREN Activity Adjustment", objtrans)
                         If ThisMin = 0 Then
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Fee", eAuditTrailDataType.Currency, "Modified", OldPrice, 0, "BELNEREN Activity Adjustment", objtrans)
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Balance", eAuditTrailDataType.Currency, "Modified", OldBalance, 0, "BELNEREN Activity Adjustment", objtrans)
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Units", eAuditTrailDataType.Currency, "Modified", 1, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Fee", eAuditTrailDataType.Currency, "Modified", OldPrice, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Balance", eAuditTrailDataType.Currency, "Modified", OldBalance, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Units", eAuditTrailDataType.Currency, "Modified", 1, 0, "BELNEREN Activity Adjustment", objtrans)
                         End If
                     End If
                 Next ThisLvItem
