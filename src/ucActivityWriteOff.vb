@@ -39,7 +39,7 @@ Public Class ucActivityWriteOff
     ''' Column layout is written back only when the user resized or reordered a column since the
     ''' last save.
     ''' </summary>
-    Private Sub ucSeltaNia_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub ucActivityWriteOff_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         If mUpdateLVActivity Then
             Call classListViewCtrlSetup.UpdateUsersSettings(gDBConnection, lvActivity, MyListViewControl.ActivityWriteOff, cmsLVActivity, gUserID)
             mUpdateLVActivity = False
@@ -135,7 +135,6 @@ Public Class ucActivityWriteOff
 
 
     Private Sub SetuplvActivity()
-        Dim TempCol As ColumnHeader = Nothing
         Try
             mLvCtrlActivityCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
 
@@ -187,14 +186,14 @@ Public Class ucActivityWriteOff
                 If mCancel Then Exit Do
                 System.Windows.Forms.Application.DoEvents()
 
-                ' The array grows by one before each AddTolvMain call, which fills the last slot.
+                ' The array grows by one before each AddTolvActivity call, which fills the last slot.
                 If ItemArray Is Nothing Then
                     ReDim ItemArray(0)
                 Else
                     ReDim Preserve ItemArray(ItemArray.Length)
                 End If
 
-                Call AddTolvMain(mActivityLogCls, False, ItemArray)
+                Call AddTolvActivity(mActivityLogCls, False, ItemArray)
 
                 ' Rows are added in bulk; past 100000 pending rows they are flushed into the list
                 ' and a new array is started.
@@ -226,11 +225,10 @@ Public Class ucActivityWriteOff
     ''' Adds or updates one row keyed by UniqueID. With ItemArray Nothing the row goes straight into
     ''' the list; otherwise it is stored in the array's last slot for the caller to add.
     ''' </summary>
-    Public Sub AddTolvMain(ByVal ActivityCls As classActivityLog_List, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
+    Public Sub AddTolvActivity(ByVal ActivityCls As classActivityLog_List, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
         Dim lvItem As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim FirstColumnName As String = lvActivity.Columns(0).Name
-        Dim x As Integer = 0
 
 
         Try
@@ -371,8 +369,8 @@ Public Class ucActivityWriteOff
             Dim ThisDateTime As DateTime
             Dim RunningMinutes As Integer = 0
             Dim ThisMin As Integer = 0
-            Dim LastClient As String = ("")
-            Dim ThisClient As String = ("")
+            Dim LastClient As String = ""
+            Dim ThisClient As String = ""
             Dim ChangesMade As Boolean = False
             Dim ChangeCount As Long = 0
             Dim ThisBalance As Decimal = Nothing
@@ -495,7 +493,7 @@ Public Class ucActivityWriteOff
     ''' Val reads only a leading number, so text without one gives 0; when no person with a positive
     ''' ID comes back, the box and name label are cleared.
     ''' </summary>
-    Private Sub tbPatientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbActivityWOClientFilter.Validating
+    Private Sub tbActivityWOClientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbActivityWOClientFilter.Validating
         Dim PeopleCls As classPeople = Nothing
         Dim ID As Long = 0
         Try
@@ -576,13 +574,13 @@ Public Class ucActivityWriteOff
                     ' so saving again does nothing until another preview.
                     If ThisLvItem.ForeColor = Color.Blue Then
                         'LoadByUID adds imported activity data
-                        ActivityCls.LoadByUID(CStr(ThisLvItem.Name))
+                        ActivityCls.LoadByUID(ThisLvItem.Name)
 
                         'data written to users locale is saved to database here
                         ThisMin = CInt(ThisLvItem.SubItems("NewMinutes").Text)
                         OldMinutes = CInt(ThisLvItem.SubItems("Minutes").Text)
-                        OldPrice = (ActivityCls.Fee)
-                        OldBalance = (ActivityCls.Balance)
+                        OldPrice = ActivityCls.Fee
+                        OldBalance = ActivityCls.Balance
                         ActivityCls.Minutes = ThisMin
                         ' NewMinutes 0 marks a joined row, whose fee, balance and units are
                         ' cleared; anchor rows only get the group's total minutes.
@@ -595,12 +593,12 @@ Public Class ucActivityWriteOff
                         ActivityCls.Save()
                         ' Audit records use the same transaction, so they commit or roll back with
                         ' the activity rows.
-                        Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Minutes", eAuditTrailDataType.Integer, "Modified", OldMinutes, ThisMin, "BELNEREN Activity Adjustment", objtrans)
-                        Call AddAuditRecord(CStr(ActivityCls.UniqueID), "ImportBatchKey", eAuditTrailDataType.String, "Modified", "", ThisBatchKey, "BELNEREN Activity Adjustment", objtrans)
+                        Call AddAuditRecord(ActivityCls.UniqueID, "Minutes", eAuditTrailDataType.Integer, "Modified", OldMinutes, ThisMin, "BELNEREN Activity Adjustment", objtrans)
+                        Call AddAuditRecord(ActivityCls.UniqueID, "ImportBatchKey", eAuditTrailDataType.String, "Modified", "", ThisBatchKey, "BELNEREN Activity Adjustment", objtrans)
                         If ThisMin = 0 Then
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Fee", eAuditTrailDataType.Currency, "Modified", OldPrice, 0, "BELNEREN Activity Adjustment", objtrans)
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Balance", eAuditTrailDataType.Currency, "Modified", OldBalance, 0, "BELNEREN Activity Adjustment", objtrans)
-                            Call AddAuditRecord(CStr(ActivityCls.UniqueID), "Units", eAuditTrailDataType.Currency, "Modified", 1, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Fee", eAuditTrailDataType.Currency, "Modified", OldPrice, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Balance", eAuditTrailDataType.Currency, "Modified", OldBalance, 0, "BELNEREN Activity Adjustment", objtrans)
+                            Call AddAuditRecord(ActivityCls.UniqueID, "Units", eAuditTrailDataType.Currency, "Modified", 1, 0, "BELNEREN Activity Adjustment", objtrans)
                         End If
                     End If
                 Next ThisLvItem

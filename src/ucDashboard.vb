@@ -55,7 +55,7 @@ Public Class ucDashboard
     ''' The aging layout is saved under the format name and the totals layout under the user ID,
     ''' matching how each was loaded.
     ''' </summary>
-    Private Sub ucSeltaNia_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub ucDashboard_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         mLvCtrlAgingCls.UpdateUsersSettings(Controls, combAgingFormat.Text)
         mLvCtrlTotalsCls.UpdateUsersSettings(Controls, gUserID)
 
@@ -247,7 +247,6 @@ Public Class ucDashboard
     ''' header and no menu, so it lines up under lvAging.
     ''' </summary>
     Private Sub SetuplvAging()
-        Dim Col As ColumnHeader = Nothing
 
         Try
 
@@ -277,7 +276,6 @@ Public Class ucDashboard
     ''' The Totals layout is keyed by the user ID, not by a format name.
     ''' </summary>
     Private Sub SetuplvTotals()
-        Dim Col As ColumnHeader = Nothing
 
         Try
             mLvCtrlTotalsCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -462,7 +460,6 @@ Public Class ucDashboard
         Dim lvi As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim DescriptionText As String = LVCtrl.Columns(0).Name
-        Dim Index As Integer = 0
 
         Try
 
@@ -668,7 +665,6 @@ Public Class ucDashboard
         Dim lvi As ListViewItem = Nothing
         Dim NewItem As Boolean = False
         Dim DescriptionText As String = LVCtrl.Columns(0).Name
-        Dim Index As Integer = 0
 
         Try
 
@@ -751,7 +747,7 @@ Public Class ucDashboard
     ''' <summary>
     ''' Text and label are cleared first, so an ID that matches nothing leaves both empty.
     ''' </summary>
-    Private Sub tbPatientFilter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbFinancialLkup.Validating
+    Private Sub tbFinancialLkup_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles tbFinancialLkup.Validating
         Dim LookupText As String = ""
         Dim PayerCls As classPeople = Nothing
         Dim ProviderCls As classCareProvider = Nothing
@@ -1508,7 +1504,6 @@ Public Class ucDashboard
     ''' </summary>
     Private Function SaveDataCustomize() As Boolean
         Dim Count As Integer = 0
-        Dim Success As Boolean = False
 
         Try
 
@@ -1532,9 +1527,7 @@ Public Class ucDashboard
 
             End With
 
-            Success = True
-
-            Return Success
+            Return True
 
         Catch ex As Exception
             Throw
