@@ -140,7 +140,7 @@ Friend Class SearchUtils
             If ForCRW Then
               myValue = "DateTime(" & CDate(Value).Year & "," & CDate(Value).Month & "," & CDate(Value).Day & ",0,0,0)"
             Else
-              If MyUtils.GloablVars.mIsMSAccessDB Then
+              If MyUtils.GlobalVars.mIsMSAccessDB Then
                 ' Access dates sit between # marks. Any value holding a # or not reading as a date
                 ' is rejected, so it cannot end the literal early.
                 If Value.Contains("#") OrElse Not IsDate(Value) Then
@@ -442,7 +442,7 @@ Friend Class SearchUtils
             ' builds for reports.
             myField = "DateValue(" & DBField & ")"
           Else
-            If MyUtils.GloablVars.mIsMSAccessDB Then
+            If MyUtils.GlobalVars.mIsMSAccessDB Then
               ' On Access only these two columns are cut to the date. Other date columns are
               ' compared as stored.
               If DBField.ToLower = "entereddate" OrElse DBField.ToLower = "modifieddate" Then

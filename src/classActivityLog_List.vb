@@ -89,7 +89,7 @@ Public Class classActivityLog_List
         Dim TmpOrderSQL As String = ""
         Dim TmpFromClause As String
         Try
-            If MyUtils.GloablVars.mIsMSAccessDB = True Then
+            If MyUtils.GlobalVars.mIsMSAccessDB = True Then
                 TmpFromClause = mAccessFromClause
                 ' Access joins strings with & and treats a null as empty.
                 TmpOrderSQL = " Order By LastName & ', ' & FirstName & '(' & PeopleID & ')', ActivityDate, ActivityStarted "

@@ -51,7 +51,7 @@ Public Class classCareProvider
         Dim SQLWhere As String = " And CareProvider.Active = 1 "
 
         Try
-            If GloablVars.mIsMSAccessDB Then
+            If GlobalVars.mIsMSAccessDB Then
                 SQLFrom = " From CareProvider "
             Else
                 SQLFrom = " From CareProvider "

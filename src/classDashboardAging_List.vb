@@ -37,7 +37,7 @@ Public Class classDashboardAging_List
     Private mJoinProvider As String = "CareProvider INNER JOIN ActivityLog ON CareProvider.CareProviderID = ActivityLog.CareProviderID"
 
     ''' <summary>
-    ''' Used instead of mSQLFromClause when GloablVars.mIsMSAccessDB is set, so it must keep the
+    ''' Used instead of mSQLFromClause when GlobalVars.mIsMSAccessDB is set, so it must keep the
     ''' same placeholders.
     ''' </summary>
     Private Const mAccessFromClause As String = "SELECT @Desc As Description, @Active As [Active] " +
@@ -105,7 +105,7 @@ Public Class classDashboardAging_List
                 WhereClause += " And " + GenerateWhereClause(SearchFieldDataType.DateField, "ActivityLog.ActivityDate", SearchType.LessThanOrEqualTo, EndDate, "", False, "")
             End If
 
-            If GloablVars.mIsMSAccessDB Then
+            If GlobalVars.mIsMSAccessDB Then
                 mSQLFrom = mAccessFromClause
             Else
                 mSQLFrom = mSQLFromClause

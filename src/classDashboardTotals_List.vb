@@ -107,7 +107,7 @@ Public Class classDashboardTotals_List
             End If
 
 
-            If MyUtils.GloablVars.mIsMSAccessDB = True Then
+            If MyUtils.GlobalVars.mIsMSAccessDB = True Then
                 TmpSQL = mAccessFromClause
             Else
                 TmpSQL = mSQLFromClause

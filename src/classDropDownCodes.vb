@@ -291,7 +291,7 @@ LeaveAndDoIt:
                 If DropDownType = DropDownType.None Then
                     ' Access Like uses * as its wildcard where other engines use %. Those engines
                     ' also read _ as any one character, so there it is bracketed to mean itself.
-                    If MyUtils.GloablVars.mIsMSAccessDB Then
+                    If MyUtils.GlobalVars.mIsMSAccessDB Then
                         sQ &= " Where DropDownType Not Like '_*' "
                     Else
                         sQ &= " Where DropDownType Not Like '[_]%' "
@@ -318,7 +318,7 @@ LeaveAndDoIt:
                 Case DropDownSortDisplayField.NumericCode
                     ' Expects every code of the type to be numeric. Access has no CAST; Val reads
                     ' the number there.
-                    If MyUtils.GloablVars.mIsMSAccessDB Then
+                    If MyUtils.GlobalVars.mIsMSAccessDB Then
                         sQ &= " Order By Val(Code)"
                     Else
                         sQ &= " Order By CAST(Code AS Decimal)"

@@ -112,7 +112,7 @@ Public Class classPeople
         Dim WHERE_STR As String = " And People.Active = 1 And People.ID > 0 "
 
         Try
-            If GloablVars.mIsMSAccessDB Then
+            If GlobalVars.mIsMSAccessDB Then
                 AS_STR = " From People "
             Else
                 AS_STR = " From People "

@@ -5,7 +5,7 @@ Imports SeltaNia.SharedUtils
 Namespace MyUtils
 ''' <summary>
 ''' Shared ODBC helpers for SQL Server and Access. Several methods pick their SQL from the shared
-''' GloablVars flags that LogOnServer sets, so LogOnServer must run first.
+''' GlobalVars flags that LogOnServer sets, so LogOnServer must run first.
 ''' </summary>
 Friend Class MyODBC
 
@@ -252,12 +252,12 @@ Friend Class MyODBC
 
         For Each SqlClient In SqlClientList
 
-            GloablVars.mLogonErrorMsg = ""
+            GlobalVars.mLogonErrorMsg = ""
             ' A driver remembered in mSqlClient from an earlier logon is used on the first pass in
             ' place of the first list entry. The Catch clears it after a failure, so later passes
             ' use their own list entry.
-            If GloablVars.mSqlClient = "" Then
-                GloablVars.mSqlClient = SqlClient
+            If GlobalVars.mSqlClient = "" Then
+                GlobalVars.mSqlClient = SqlClient
             End If
 
             Try
@@ -275,7 +275,7 @@ Friend Class MyODBC
                         End If
                         ' The Access string does not depend on the driver, so each pass retries
                         ' the same string. This method never sets mIsMSAccessDB back to False.
-                        GloablVars.mIsMSAccessDB = True
+                        GlobalVars.mIsMSAccessDB = True
                     Else
                         If Database = "" Then
                             If UserID = "" Then
@@ -290,9 +290,9 @@ Friend Class MyODBC
                             ' An empty UserID selects Windows authentication. The empty UID and
                             ' Pwd are sent but play no part in that login.
                             If UserID = "" Then
-                                .ConnectionString = "Driver={" & GloablVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=Yes;Database=" & Database & ";Server=" & Server & ";MARS_Connection=yes;"
+                                .ConnectionString = "Driver={" & GlobalVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=Yes;Database=" & Database & ";Server=" & Server & ";MARS_Connection=yes;"
                             Else
-                                .ConnectionString = "Driver={" & GloablVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=No;Database=" & Database & ";Server=" & Server & ";MARS_Connection=yes;"
+                                .ConnectionString = "Driver={" & GlobalVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=No;Database=" & Database & ";Server=" & Server & ";MARS_Connection=yes;"
                             End If
                         End If
                     End If
@@ -305,7 +305,7 @@ Friend Class MyODBC
 
                     .Open()
 
-                    If GloablVars.mIsMSAccessDB = False Then
+                    If GlobalVars.mIsMSAccessDB = False Then
                         Try
                             sSQL = "Select ServerProperty('productversion')"
                             Dr = New OdbcCommand(sSQL, ODBCConn)
@@ -313,9 +313,9 @@ Friend Class MyODBC
                             ' Only the major version is kept: "10.50.1600.1" gives 10. Any
                             ' failure, including a value without a dot, sets -1, which
                             ' Tables.DoesExist treats like a version below 9.
-                            GloablVars.SQLVersion = Convert.ToInt64(Thing.Substring(0, Thing.IndexOf(".")))
+                            GlobalVars.SQLVersion = Convert.ToInt64(Thing.Substring(0, Thing.IndexOf(".")))
                         Catch ex As Exception
-                            GloablVars.SQLVersion = -1
+                            GlobalVars.SQLVersion = -1
                         End Try
                     End If
 
@@ -324,14 +324,14 @@ Friend Class MyODBC
                     ' string instead of the DSN one. This step is skipped when the version query
                     ' failed.
                     If Database = "" Then
-                        GloablVars.mDBName = .Database
-                        GloablVars.mServerName = .DataSource
-                        If GloablVars.SQLVersion > -1 Then
+                        GlobalVars.mDBName = .Database
+                        GlobalVars.mServerName = .DataSource
+                        If GlobalVars.SQLVersion > -1 Then
                             .Close()
                             If UserID = "" Then
-                                .ConnectionString = "Driver={" & GloablVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=Yes;Database=" & GloablVars.mDBName & ";Server=" & GloablVars.mServerName & ";MARS_Connection=yes;"
+                                .ConnectionString = "Driver={" & GlobalVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=Yes;Database=" & GlobalVars.mDBName & ";Server=" & GlobalVars.mServerName & ";MARS_Connection=yes;"
                             Else
-                                .ConnectionString = "Driver={" & GloablVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=No;Database=" & GloablVars.mDBName & ";Server=" & GloablVars.mServerName & ";MARS_Connection=yes;"
+                                .ConnectionString = "Driver={" & GlobalVars.mSqlClient & "};Pwd=" & Pwd & ";UID=" & UserID & ";Trusted_Connection=No;Database=" & GlobalVars.mDBName & ";Server=" & GlobalVars.mServerName & ";MARS_Connection=yes;"
                             End If
 
                             If GlobalConnectionString IsNot Nothing Then
@@ -360,10 +360,10 @@ Friend Class MyODBC
                             DisplayError(ex, IgnoreError)
                         End If
                     End If
-                    GloablVars.mLogonErrorMsg = ex.Message
+                    GlobalVars.mLogonErrorMsg = ex.Message
                     IsSuccess = False
                 End If
-                GloablVars.mSqlClient = ""
+                GlobalVars.mSqlClient = ""
             End Try
             If IsSuccess = True Then
                 Exit For
@@ -431,7 +431,7 @@ Friend Class MyODBC
                         ' mMinDateAccess is put before the original text, so "10:30" is stored as
                         ' mMinDateAccess followed by " 10:30".
                         If CDate(NewValue).Date = Date.MinValue Then
-                            DRow(Column) = GloablVars.mMinDateAccess & " " & NewValue
+                            DRow(Column) = GlobalVars.mMinDateAccess & " " & NewValue
                         Else
                             DRow(Column) = NewValue
                         End If
@@ -928,7 +928,7 @@ Friend Class MyODBC
             AccessSQL = "Drop Index [" & IndexName & "] On [" & TableName & "]"
             myCmd = New OdbcCommand("", DBCon, DBTrans)
             Try
-                If GloablVars.mIsMSAccessDB Then
+                If GlobalVars.mIsMSAccessDB Then
                     myCmd.CommandText = AccessSQL
                 Else
                     myCmd.CommandText = ServerSQL
@@ -1031,7 +1031,7 @@ Friend Class MyODBC
                         sSQL &= "Unique "
                     End If
 
-                    If GloablVars.mIsMSAccessDB Then
+                    If GlobalVars.mIsMSAccessDB Then
                         sSQL = sSQL & " Index [" & IndexName & "] On [" & TableName & "](" & ColumnList & ")"
                     Else
                         If Clustered Then
@@ -1266,11 +1266,11 @@ Friend Class MyODBC
             Dim sSQL As String = ""
             Result = Nothing
             Try
-                If GloablVars.mIsMSAccessDB Then
+                If GlobalVars.mIsMSAccessDB Then
                     ' On Access the count query succeeds only if the table exists, and Count(*)
                     ' always returns a value.
                     sSQL = "Select Count(*) From [" & TableOrViewName & "]"
-                ElseIf GloablVars.SQLVersion >= 9 Then
+                ElseIf GlobalVars.SQLVersion >= 9 Then
                     If IsView = False Then
                         sSQL = "Select Name From Sys.Tables Where Name = ?"
                     Else
@@ -1283,7 +1283,7 @@ Friend Class MyODBC
                 End If
 
                 myCmd = New OdbcCommand(sSQL, DBCon, DBTRans)
-                If Not GloablVars.mIsMSAccessDB Then
+                If Not GlobalVars.mIsMSAccessDB Then
                     myCmd.Parameters.AddWithValue("Name", If(TableOrViewName, ""))
                 End If
                 If DBCon.State <> ConnectionState.Open Then
@@ -1614,7 +1614,7 @@ Friend Class MyODBC
 
             NewGUID = ""
             Try
-                If GloablVars.mIsMSAccessDB Then
+                If GlobalVars.mIsMSAccessDB Then
                     NewGUID = Guid.NewGuid.ToString
                 ElseIf DBCon.State = ConnectionState.Closed Then
                     DBCon.Open()

@@ -2,7 +2,7 @@ Namespace MyUtils
 ''' <summary>
 ''' Store global variables
 ''' </summary>
-Friend Module GloablVars
+Friend Module GlobalVars
     ''' <summary>
     ''' Shared connection settings start empty or False and hold values only once other code assigns
     ''' them.
