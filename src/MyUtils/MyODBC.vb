@@ -242,9 +242,9 @@ Friend Class MyODBC
         Dim sSQL As String
         Dim SqlClientList As String()
         Dim IsSuccess As Boolean
-        Dim Thing As String
+        Dim ProductVersion As String
         Dim SqlClient As String
-        Dim Dr As OdbcCommand = Nothing
+        Dim VersionCmd As OdbcCommand = Nothing
 
         sSQL = ""
         IsSuccess = False
@@ -308,12 +308,12 @@ Friend Class MyODBC
                     If GlobalVars.mIsMSAccessDB = False Then
                         Try
                             sSQL = "Select ServerProperty('productversion')"
-                            Dr = New OdbcCommand(sSQL, ODBCConn)
-                            Thing = Dr.ExecuteScalar
+                            VersionCmd = New OdbcCommand(sSQL, ODBCConn)
+                            ProductVersion = VersionCmd.ExecuteScalar
                             ' Only the major version is kept: "10.50.1600.1" gives 10. Any
                             ' failure, including a value without a dot, sets -1, which
                             ' Tables.DoesExist treats like a version below 9.
-                            GlobalVars.SQLVersion = Convert.ToInt64(Thing.Substring(0, Thing.IndexOf(".")))
+                            GlobalVars.SQLVersion = Convert.ToInt64(ProductVersion.Substring(0, ProductVersion.IndexOf(".")))
                         Catch ex As Exception
                             GlobalVars.SQLVersion = -1
                         End Try
