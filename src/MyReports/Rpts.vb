@@ -214,7 +214,7 @@ Public Class Rpts
         Dim MySubreport As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
         Dim exportOptions As New ExportOptions
         Dim toDiskOptions As New DiskFileDestinationOptions
-        Dim RichTextBoxSelection As String = ""
+        Dim GroupFieldName As String = ""
         Dim IsAccessDB As Boolean = False
         Dim TempSearchString As String = ""
         Dim FileName As String = ""
@@ -293,8 +293,8 @@ Public Class Rpts
                     ' Clears GroupField1 to GroupField10. The first missing formula ends the whole
                     ' loop through the exception, so only the formulas before a gap are cleared.
                     For i As Short = 1 To 10
-                        RichTextBoxSelection = "GroupField" & i.ToString
-                        Report.DataDefinition.FormulaFields.Item(RichTextBoxSelection).Text = ""
+                        GroupFieldName = "GroupField" & i.ToString
+                        Report.DataDefinition.FormulaFields.Item(GroupFieldName).Text = ""
                     Next
                 Catch ex2 As Exception
                 End Try
