@@ -610,24 +610,24 @@ CreateFileListErr:
         ''' <summary>Get the Application Folder of an Application
         ''' </summary>
         ''' <returns>String</returns>
-        ''' <remarks>Use Application.ExecutablePath and returns only C:\Programs\MyApplication\ as the IniFileName Path</remarks>
+        ''' <remarks>Use Application.ExecutablePath and returns only its folder, C:\Programs\MyApplication\</remarks>
         Public Shared Function GetAppFolder() As String
-            Dim IniFileName As String = ""
+            Dim AppFolder As String = ""
             Dim Position As Short
             Try
-                IniFileName = Application.ExecutablePath
-                Position = CShort(IniFileName.LastIndexOf("\"))
+                AppFolder = Application.ExecutablePath
+                Position = CShort(AppFolder.LastIndexOf("\"))
                 If Position > 0 Then 'Get Position of Last \
                     ' Position + 1 keeps the trailing backslash. Without a backslash after the
                     ' first character, the full path is returned.
-                    IniFileName = IniFileName.Substring(0, Position + 1)
+                    AppFolder = AppFolder.Substring(0, Position + 1)
                 End If
 
             Catch ex As Exception
                 Throw
             Finally
                 ' Set in Finally so the return value is assigned even when the error is rethrown.
-                GetAppFolder = IniFileName
+                GetAppFolder = AppFolder
             End Try
         End Function
 
