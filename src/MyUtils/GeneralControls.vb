@@ -142,34 +142,30 @@ Friend Module GeneralControls
     ''' ValueMember before the DataSource lets SelectedValue resolve against it.
     ''' </summary>
     Public Sub SetCombDataSource(ByVal CombCtrl As ComboBox, ByVal DSColl As Microsoft.VisualBasic.Collection, Optional ByVal SelectedValue As String = "", Optional ByVal DisplayMember As String = "DisplayMember", Optional ByVal ValueMember As String = "ValueMember")
-        Dim ComboCtrl As ComboBox
 
         Try
             SelectedValue = MyODBC.CheckNullStr(SelectedValue)
-            ComboCtrl = CombCtrl
-            ComboCtrl.DataSource = Nothing
+            CombCtrl.DataSource = Nothing
 
             If DSColl.Count > 0 Then
-                ComboCtrl.DisplayMember = DisplayMember
-                ComboCtrl.ValueMember = ValueMember
-                ComboCtrl.DataSource = DSColl
-                ComboCtrl.DisplayMember = DisplayMember
+                CombCtrl.DisplayMember = DisplayMember
+                CombCtrl.ValueMember = ValueMember
+                CombCtrl.DataSource = DSColl
+                CombCtrl.DisplayMember = DisplayMember
                 If SelectedValue = "" Then
-                    If ComboCtrl.SelectedIndex > -1 Then ComboCtrl.SelectedIndex = -1
+                    If CombCtrl.SelectedIndex > -1 Then CombCtrl.SelectedIndex = -1
                 Else
                     ' A value that is not in the list leaves SelectedIndex at -1, so the value is
                     ' written into the text instead.
-                    ComboCtrl.SelectedValue = SelectedValue
-                    If ComboCtrl.SelectedIndex = -1 Then
-                        ComboCtrl.Text = SelectedValue
+                    CombCtrl.SelectedValue = SelectedValue
+                    If CombCtrl.SelectedIndex = -1 Then
+                        CombCtrl.Text = SelectedValue
                     End If
                 End If
             Else    'If it's empty set DataSource to nothing
-                ComboCtrl.Items.Add("")
-                ComboCtrl.Items.Remove("")
+                CombCtrl.Items.Add("")
+                CombCtrl.Items.Remove("")
             End If
-
-            ComboCtrl = Nothing
 
         Catch ex As Exception
             DisplayError(ex, True)
@@ -178,23 +174,19 @@ Friend Module GeneralControls
     End Sub
 
     Public Sub SetCombDataSource(ByVal CombCtrl As DataGridViewComboBoxColumn, ByVal DSColl As Microsoft.VisualBasic.Collection, Optional ByVal DisplayMember As String = "DisplayMember", Optional ByVal ValueMember As String = "ValueMember")
-        Dim ComboCtrl As DataGridViewComboBoxColumn
 
         Try
-            ComboCtrl = CombCtrl
-            ComboCtrl.DataSource = Nothing
+            CombCtrl.DataSource = Nothing
 
             If DSColl.Count > 0 Then
-                ComboCtrl.DisplayMember = DisplayMember
-                ComboCtrl.ValueMember = ValueMember
-                ComboCtrl.DataSource = DSColl
-                ComboCtrl.DisplayMember = DisplayMember
+                CombCtrl.DisplayMember = DisplayMember
+                CombCtrl.ValueMember = ValueMember
+                CombCtrl.DataSource = DSColl
+                CombCtrl.DisplayMember = DisplayMember
             Else    'If it's empty set DataSource to nothing
-                ComboCtrl.Items.Add("")
-                ComboCtrl.Items.Remove("")
+                CombCtrl.Items.Add("")
+                CombCtrl.Items.Remove("")
             End If
-
-            ComboCtrl = Nothing
 
         Catch ex As Exception
             DisplayError(ex, True)
