@@ -1021,15 +1021,10 @@ Public Class Rpts
 
         Public Shared Sub SetReportCommonFomulas(ByVal MyReport As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal ReportName As String, ByVal UserName As String)
             Try
-
-                Dim ReportDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument
-
-                ReportDoc = MyReport
-
                 Try
                     ' Each common formula is optional. Reports without PreparedBy or SummaryOnly
                     ' skip it silently.
-                    ReportDoc.DataDefinition.FormulaFields.Item("PreparedBy").Text = "Formula = " & """" & UserName & """"
+                    MyReport.DataDefinition.FormulaFields.Item("PreparedBy").Text = "Formula = " & """" & UserName & """"
                 Catch ex As Exception
 
                 End Try
@@ -1039,9 +1034,9 @@ Public Class Rpts
                         ' SummaryOnly is true when the report name contains "summary" in any case.
                         ' The Boolean is concatenated into the text "Formula = True" or "Formula =
                         ' False".
-                        ReportDoc.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & True
+                        MyReport.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & True
                     Else
-                        ReportDoc.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & False
+                        MyReport.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & False
                     End If
                 Catch ex As Exception
 
