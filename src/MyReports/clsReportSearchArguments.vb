@@ -572,7 +572,7 @@ Namespace MyReports
 					GetFirst()
 					Do While GetNext()
 						lTables(liIndex) = TableName
-						liIndex += CShort(1)
+						liIndex += 1
 					Loop
 					Return lTables
 				Catch ex As Exception
