@@ -214,7 +214,7 @@ Public Class Rpts
         Dim MySubreport As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
         Dim exportOptions As New ExportOptions
         Dim toDiskOptions As New DiskFileDestinationOptions
-        Dim RichTextBoxSelection As String = ""
+        Dim GroupFieldName As String = ""
         Dim IsAccessDB As Boolean = False
         Dim TempSearchString As String = ""
         Dim FileName As String = ""
@@ -293,8 +293,8 @@ Public Class Rpts
                     ' Clears GroupField1 to GroupField10. The first missing formula ends the whole
                     ' loop through the exception, so only the formulas before a gap are cleared.
                     For i As Short = 1 To 10
-                        RichTextBoxSelection = "GroupField" & i.ToString
-                        Report.DataDefinition.FormulaFields.Item(RichTextBoxSelection).Text = ""
+                        GroupFieldName = "GroupField" & i.ToString
+                        Report.DataDefinition.FormulaFields.Item(GroupFieldName).Text = ""
                     Next
                 Catch ex2 As Exception
                 End Try
@@ -1021,15 +1021,10 @@ Public Class Rpts
 
         Public Shared Sub SetReportCommonFomulas(ByVal MyReport As CrystalDecisions.CrystalReports.Engine.ReportDocument, ByVal ReportName As String, ByVal UserName As String)
             Try
-
-                Dim ReportDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument
-
-                ReportDoc = MyReport
-
                 Try
                     ' Each common formula is optional. Reports without PreparedBy or SummaryOnly
                     ' skip it silently.
-                    ReportDoc.DataDefinition.FormulaFields.Item("PreparedBy").Text = "Formula = " & """" & UserName & """"
+                    MyReport.DataDefinition.FormulaFields.Item("PreparedBy").Text = "Formula = " & """" & UserName & """"
                 Catch ex As Exception
 
                 End Try
@@ -1039,9 +1034,9 @@ Public Class Rpts
                         ' SummaryOnly is true when the report name contains "summary" in any case.
                         ' The Boolean is concatenated into the text "Formula = True" or "Formula =
                         ' False".
-                        ReportDoc.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & True
+                        MyReport.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & True
                     Else
-                        ReportDoc.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & False
+                        MyReport.DataDefinition.FormulaFields.Item("SummaryOnly").Text = "Formula = " & False
                     End If
                 Catch ex As Exception
 
