@@ -52,10 +52,10 @@ Partial Public Class ucSeltaNia
         Dim vDR As OdbcDataReader
         Dim vSQL As String
         Dim vWriter As StreamWriter = Nothing
-        Dim vLogPath As String = ""
-        Dim vLogFile As String
+        Dim vExportPath As String = ""
+        Dim vExportFile As String
 
-        vCmd = Nothing : vDR = Nothing : vSQL = "" : vLogFile = ""
+        vCmd = Nothing : vDR = Nothing : vSQL = "" : vExportFile = ""
 
         Dim vRowLine As String = ""
 
@@ -65,10 +65,10 @@ Partial Public Class ucSeltaNia
             vbAns = MsgBox("This will export General Contacts to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
             If vbAns = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
-                vLogPath = Path.GetFullPath(Me.tbExportFolderGeneralContacts.Text)
-                vLogFile = If(System.IO.Directory.Exists(vLogPath), "", Path.GetFileName(vLogPath))
-                If vLogFile.Contains(".") Then vLogPath = Path.GetDirectoryName(vLogPath)
-                If System.IO.Directory.Exists(vLogPath) = False Then
+                vExportPath = Path.GetFullPath(Me.tbExportFolderGeneralContacts.Text)
+                vExportFile = If(System.IO.Directory.Exists(vExportPath), "", Path.GetFileName(vExportPath))
+                If vExportFile.Contains(".") Then vExportPath = Path.GetDirectoryName(vExportPath)
+                If System.IO.Directory.Exists(vExportPath) = False Then
                     MsgBox("Please specify a valid Export Folder", MsgBoxStyle.Information, gMsgTitle)
                     Exit Sub
                 End If
@@ -76,8 +76,8 @@ Partial Public Class ucSeltaNia
                 ' Only a last path segment containing a dot, of a path that is not an existing
                 ' folder, is kept as the file name. Anything else writes BELNEREN_GC_Export.csv
                 ' into the folder.
-                If vLogFile = "" OrElse vLogFile.Contains(".") = False Then
-                    vLogFile = "BELNEREN_GC_Export.csv"
+                If vExportFile = "" OrElse vExportFile.Contains(".") = False Then
+                    vExportFile = "BELNEREN_GC_Export.csv"
                 End If
 
 
@@ -120,7 +120,7 @@ Partial Public Class ucSeltaNia
                 End If
                 vDR = vCmd.ExecuteReader()
 
-                vWriter = New StreamWriter(vLogPath & "\" & vLogFile)
+                vWriter = New StreamWriter(vExportPath & "\" & vExportFile)
 
                 vRowLine = ""
                 'write header
@@ -169,7 +169,7 @@ Partial Public Class ucSeltaNia
             ' after an error while writing rows.
             If cbAutoOpenGC.Checked AndAlso vWriter IsNot Nothing Then
                 Dim vFullPath As String
-                vFullPath = vLogPath & "\" & vLogFile
+                vFullPath = vExportPath & "\" & vExportFile
                 LaunchProcess(vFullPath, Nothing, False, False, True, Nothing)
             End If
         End Try
