@@ -289,7 +289,7 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Sub LoadlvActivity()
-        Dim PostCalcs() As ListViewItem = Nothing
+        Dim LVItems() As ListViewItem = Nothing
         Dim Activity As classDEImportActivity = Nothing
 
         Try
@@ -310,28 +310,28 @@ Partial Public Class ucSeltaNia
                 ' Keeps the form responsive while records are read one by one.
                 Application.DoEvents()
 
-                If PostCalcs Is Nothing Then
-                    ReDim PostCalcs(0)
+                If LVItems Is Nothing Then
+                    ReDim LVItems(0)
                 Else
                     ' Grows the batch by exactly one slot for the record about to be added: an
                     ' array of 5 becomes 6 with indexes 0 to 5.
-                    ReDim Preserve PostCalcs(PostCalcs.Length)
+                    ReDim Preserve LVItems(LVItems.Length)
                 End If
-                AddTolvMain(mImportActivityCls, False, PostCalcs)
+                AddTolvMain(mImportActivityCls, False, LVItems)
 
                 ' Rows are added to the list in batches instead of one at a time; a batch is
                 ' flushed once it passes 10000 items, i.e. at 10001.
-                If PostCalcs.Length > 10000 Then
-                    lvActivity.Items.AddRange(PostCalcs)
-                    PostCalcs = Nothing
+                If LVItems.Length > 10000 Then
+                    lvActivity.Items.AddRange(LVItems)
+                    LVItems = Nothing
 
                 End If
             End While
 
             ' Flush the final partial batch; it is Nothing when no records were read or the last
             ' record filled a batch exactly.
-            If PostCalcs IsNot Nothing Then
-                lvActivity.Items.AddRange(PostCalcs)
+            If LVItems IsNot Nothing Then
+                lvActivity.Items.AddRange(LVItems)
             End If
             ToolTip1.SetToolTip(lvActivity, "Activities = " & lvActivity.Items.Count)
 
