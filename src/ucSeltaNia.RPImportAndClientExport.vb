@@ -292,7 +292,7 @@ Partial Public Class ucSeltaNia
 
     Private Sub butlvImportRPUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butlvImportRPUpdate.Click
 
-        Dim blueRPType As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         ' Four slots, but only RPID and Type are filled. The target rows already exist, so
         ' AddTolvRP reads no other field.
         Dim strReplace(3) As String
@@ -311,9 +311,9 @@ Partial Public Class ucSeltaNia
             Else
             End If
 
-            blueRPType = MsgBox("Update Selected Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("Update Selected Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blueRPType = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
 
                 For Each objItemX In lvImportRP.SelectedItems
                     strReplace(0) = objItemX.Name
@@ -341,7 +341,7 @@ Partial Public Class ucSeltaNia
 
     Private Sub butImportRPImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportRPImport.Click
 
-        Dim blnImport As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         Dim objRP As classResponsibleParty = Nothing
         Dim lngResPartyID As Integer = 0
         Dim strKey As String = ""
@@ -359,9 +359,9 @@ Partial Public Class ucSeltaNia
                 Exit Sub
             End If
 
-            blnImport = MsgBox("Import All Valid Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("Import All Valid Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blnImport = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
 
                 Me.Cursor = Cursors.WaitCursor
                 ' One record object is reused for every row. LoadByID reloads it before each row's
@@ -508,7 +508,7 @@ Partial Public Class ucSeltaNia
 
     Public Sub ExportClient()
 
-        Dim blnReturn As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         Dim objCmd As OdbcCommand = Nothing
         Dim objReader As OdbcDataReader = Nothing
         Dim strCommand As String = ""
@@ -520,9 +520,9 @@ Partial Public Class ucSeltaNia
         Dim objField As Object = Nothing
 
         Try
-            blnReturn = MsgBox("This will export Clients to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("This will export Clients to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blnReturn = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
                 strFolder = System.IO.Path.GetFullPath(tbExportFolderClient.Text)
                 ' Only a last path segment containing a dot, of a path that is not an existing
