@@ -237,8 +237,8 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Function ParseLine(Line As String, Delimiter As String) As String()
-        Dim sca As New List(Of String)
-        Dim sLine As String = ""
+        Dim fieldList As New List(Of String)
+        Dim sField As String = ""
         Dim bInQuotes As Boolean = False
         Try
             ' Quotes only toggle the in-quotes state and are dropped from the output; delimiters
@@ -248,16 +248,16 @@ Partial Public Class ucSeltaNia
                 If car = ControlChars.Quote Then
                     bInQuotes = Not bInQuotes
                 ElseIf CStr(car) = Delimiter And Not bInQuotes Then
-                    sca.Add(sLine) : sLine = ""
+                    fieldList.Add(sField) : sField = ""
                 Else
-                    sLine &= car
+                    sField &= car
                 End If
             Next
-            sca.Add(sLine)
+            fieldList.Add(sField)
         Catch ex As Exception
             Throw
         End Try
-        Return sca.ToArray
+        Return fieldList.ToArray
     End Function
 
     Private Sub LoadProvComb(CombCtrl As ComboBox)
