@@ -432,7 +432,7 @@ Partial Public Class ucSeltaNia
         Dim respm As MsgBoxResult = MsgBoxResult.No
         Dim cmd As OdbcCommand
         Dim dr As OdbcDataReader
-        Dim l As String
+        Dim sql As String
         Dim sw As StreamWriter = Nothing
         Dim exportFileName As String
         Dim value As Object
@@ -440,9 +440,9 @@ Partial Public Class ucSeltaNia
         exportFileName = ""
         cmd = Nothing
         dr = Nothing
-        l = ""
-        Dim s As String = ""
-        Dim temp() As Object = Nothing
+        sql = ""
+        Dim exportLine As String = ""
+        Dim rowValues() As Object = Nothing
         value = Nothing
         Try
             respm = MsgBox("This will export Reposible Parties to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
@@ -468,44 +468,44 @@ Partial Public Class ucSeltaNia
                 ' SS must stay the last selected column: the row loop decrypts only the final
                 ' field. Adding a column after it would write encrypted identity numbers and
                 ' decrypt the wrong field.
-                l = "Select RespPartyID as RPID, RespPartyType As Type, Company, FirstName, LastName, Address, Address2, City, State, ZipCode , Email, Phone, Fax, Office, Cell, BirthDate, SS From RespParty "
-                l &= "Where RespPartyID Is Not Null "
+                sql = "Select RespPartyID as RPID, RespPartyType As Type, Company, FirstName, LastName, Address, Address2, City, State, ZipCode , Email, Phone, Fax, Office, Cell, BirthDate, SS From RespParty "
+                sql &= "Where RespPartyID Is Not Null "
                 If Not cbIncludeInactiveRP.Checked Then
-                    l &= "And Active = 1 "
+                    sql &= "And Active = 1 "
                 End If
                 If cbOnlyEmailRP.Checked Then
-                    l &= "And Email Is Not Null And Email <> ''"
+                    sql &= "And Email Is Not Null And Email <> ''"
                 End If
-                l &= "Order By RespPartyID "
-                cmd = New OdbcCommand(l, gDBConnection)
+                sql &= "Order By RespPartyID "
+                cmd = New OdbcCommand(sql, gDBConnection)
                 dr = cmd.ExecuteReader()
                 sw = New StreamWriter(exportFolderPath & "\" & exportFileName)
-                s = ""
+                exportLine = ""
                 For Each drow As DataRow In dr.GetSchemaTable.Rows
                     ' Column 0 of the schema table is the column name, so the header uses the
                     ' aliases from the query.
-                    s &= """" & drow.Item(0).ToString & ""","
+                    exportLine &= """" & drow.Item(0).ToString & ""","
                 Next
 
                 ' Drops the trailing comma after the last header.
-                s = s.Substring(0, s.Length - 1)
-                sw.WriteLine(s)
-                ReDim temp(dr.FieldCount - 1)
+                exportLine = exportLine.Substring(0, exportLine.Length - 1)
+                sw.WriteLine(exportLine)
+                ReDim rowValues(dr.FieldCount - 1)
 
                 Do While dr.Read()
-                    s = ""
-                    dr.GetValues(temp)
+                    exportLine = ""
+                    dr.GetValues(rowValues)
 
-                    For j As Int16 = 0 To (temp.Length - 2)
+                    For j As Int16 = 0 To (rowValues.Length - 2)
 
-                        value = temp(j)
+                        value = rowValues(j)
                         ' NULL values read as DBNull and are written as empty quoted fields.
-                        s &= """" & value.ToString.Replace("""", """""") & ""","
+                        exportLine &= """" & value.ToString.Replace("""", """""") & ""","
                     Next
-                    value = temp(temp.Length - 1)
-                    s &= """" & DecryptSSN(value.ToString) & """"
+                    value = rowValues(rowValues.Length - 1)
+                    exportLine &= """" & DecryptSSN(value.ToString) & """"
 
-                    sw.WriteLine(s)
+                    sw.WriteLine(exportLine)
                 Loop
 
             End If
