@@ -309,7 +309,7 @@ Partial Public Class ucSeltaNia
 
     Private Function GetActivityImportField(ByRef WhichField As String, ByVal Fields() As String) As String
         Dim Result As String = ""
-        Dim lvColdNum As Integer = 0
+        Dim lvColNum As Integer = 0
 
         Try
 
@@ -317,8 +317,8 @@ Partial Public Class ucSeltaNia
             ' up for a format must match that file's layout. A missing column or a short row
             ' yields "".
             If lvActivity.Columns.ContainsKey(WhichField) Then
-                lvColdNum = lvActivity.Columns(WhichField).Index
-                If Fields.Length > lvColdNum Then Result = Fields(lvColdNum)
+                lvColNum = lvActivity.Columns(WhichField).Index
+                If Fields.Length > lvColNum Then Result = Fields(lvColNum)
             End If
 
         Catch ex As Exception
