@@ -211,7 +211,7 @@ Partial Public Class ucSeltaNia
 
     End Sub
 
-    Private Sub lvImportRPt_ColumnWidthChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs) Handles lvImportRP.ColumnWidthChanged
+    Private Sub lvImportRP_ColumnWidthChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs) Handles lvImportRP.ColumnWidthChanged
         If mIgnoreEvents = True Then Exit Sub
         mUpdateLVImportRP = True
     End Sub
