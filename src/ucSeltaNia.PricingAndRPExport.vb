@@ -272,7 +272,7 @@ Partial Public Class ucSeltaNia
     End Function
 
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CheckPricing_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim SelectedLVI As ListViewItem
         Dim AL As classDEImportActivity = Nothing
