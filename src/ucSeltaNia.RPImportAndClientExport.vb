@@ -41,7 +41,7 @@ Partial Public Class ucSeltaNia
             Else
             End If
 
-            lvib.mControl = objItemX 'Protects the Imported Items from being edited
+            mImportedRP.Item = objItemX 'Protects the Imported Items from being edited
 
             LVCtrl.SetlvSubItem(objItemX, "RPID", Fields(0), strKey, MyUtils.ListViewItemFormatType.None)
             LVCtrl.SetlvSubItem(objItemX, "Type", Fields(1), strKey, MyUtils.ListViewItemFormatType.None)

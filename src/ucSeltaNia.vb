@@ -80,10 +80,10 @@ Partial Public Class ucSeltaNia
     ''' <summary>
     ''' Holds the imported row last loaded into lvImportRP; the list takes no label edits, so its rows stay as imported.
     ''' </summary>
-    Private lvib As New ImportedItemBlock
+    Private mImportedRP As New ImportedItemBlock
 
     Private Class ImportedItemBlock
-        Friend mControl As ListViewItem
+        Friend Item As ListViewItem
     End Class
 
 End Class
