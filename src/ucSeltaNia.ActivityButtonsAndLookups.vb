@@ -41,7 +41,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("You must select either New Client, Provider and/Or Activity with which to update Selected Activities", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Update Selected Activities?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Update Selected Activities?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 activity = New classDEImportActivity(gDBConnection)
                 people = New classPeople(gDBConnection)
@@ -104,7 +104,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("No Activities Available For Adding", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Add All Valid Activities Into BELNEREN Activity Log?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Add All Valid Activities Into BELNEREN Activity Log?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
                 ' The connection stays open for the whole loop and is closed in Finally, even if a
@@ -219,7 +219,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("No Activities Selected For Removal", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Remove All Selected Activities From Temporary Activity Log Table?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Remove All Selected Activities From Temporary Activity Log Table?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 activity = New classDEImportActivity(gDBConnection)
                 For Each lvItem As ListViewItem In Me.lvActivity.SelectedItems

@@ -340,7 +340,7 @@ Partial Public Class ucSeltaNia
             DEActivity.ImportErrors = ""
 
             ' A blank amount becomes 0 so the Contains and arithmetic below always have a value.
-            If String.IsNullOrWhiteSpace(DEActivity.ActivityAmount) Then DEActivity.ActivityAmount = CInt(0)
+            If String.IsNullOrWhiteSpace(DEActivity.ActivityAmount) Then DEActivity.ActivityAmount = 0
             If combImportActivityFormat.Text = "BizLog" AndAlso Not FromUpdate Then
                 If DEActivity.ActivityAmount.Contains(":") Then
                     Pieces = DEActivity.ActivityAmount.Split(":"c)
@@ -353,7 +353,7 @@ Partial Public Class ucSeltaNia
                         If Not String.IsNullOrWhiteSpace(Pieces(0)) Then
                             DEActivity.ActivityAmount = Pieces(0)
                         Else
-                            DEActivity.ActivityAmount = CInt(0)
+                            DEActivity.ActivityAmount = 0
                         End If
                         If Not String.IsNullOrWhiteSpace(Pieces(1)) AndAlso Convert.ToInt32(Pieces(1)) > 0 Then
                             DEActivity.ActivityAmount += 1
@@ -361,7 +361,7 @@ Partial Public Class ucSeltaNia
                     End If
                 Else
                     ' A BizLog amount with no colon counts as one minute, whatever its value.
-                    DEActivity.ActivityAmount = CInt(1)
+                    DEActivity.ActivityAmount = 1
                 End If
             ElseIf combImportActivityFormat.Text = "Chromata" Then
                 If Not FromUpdate Then
@@ -378,7 +378,7 @@ Partial Public Class ucSeltaNia
                         ' Other formats read "h:mm" as minutes, so "1:30" becomes 90.
                         DEActivity.ActivityAmount = Convert.ToInt32(Pieces(0)) * 60
                     Else
-                        DEActivity.ActivityAmount = CInt(0)
+                        DEActivity.ActivityAmount = 0
                     End If
                     If Not String.IsNullOrWhiteSpace(Pieces(1)) Then DEActivity.ActivityAmount += Convert.ToInt32(Pieces(1))
                 End If
