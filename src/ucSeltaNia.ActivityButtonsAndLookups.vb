@@ -90,7 +90,6 @@ Partial Public Class ucSeltaNia
         Dim result As MsgBoxResult = MsgBoxResult.No
         Dim listActivity As classDEImportActivity = Nothing
         Dim listImportFile As classDEImportFile = Nothing
-        Dim skipCount As Integer = 0
         Dim da As OdbcDataAdapter = Nothing
         Dim importActivityLog As DataTable = New DataTable
         Dim row As DataRow = Nothing
@@ -188,7 +187,6 @@ Partial Public Class ucSeltaNia
                                     listImportFile.Save()
                                 Else
                                     item.ImageIndex = 1
-                                    skipCount += 1
                                 End If
                             End If
                         End If

@@ -202,8 +202,6 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Sub SetuplvGeneralContact()
-        Dim vColHead As ColumnHeader = Nothing
-        Dim vCustomizeCols() As String = Nothing
 
         Try
             mLvCtrlGeneralContactCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -219,8 +217,6 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Sub SetuplvImportRP()
-        Dim vColHead As ColumnHeader = Nothing
-        Dim vCustomizeCols() As String = Nothing
 
         Try
             mLvCtrlImportRPCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -240,11 +236,9 @@ Partial Public Class ucSeltaNia
         Dim vSortColumn As String
         Dim nItem As ListViewItem = Nothing
         Dim vInvalid As String
-        Dim vDoEvents As Integer = Nothing
 
         vNewItem = False
         vSortColumn = lvImportGeneralContact.Columns.Item(0).Name
-        vDoEvents = 0
         vInvalid = ""
 
         Try
@@ -458,9 +452,7 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Function PreProcessGeneralContact(ByVal Fields() As String, Optional ByVal FromUpdate As Boolean = False) As String
-        Dim vPerson As classPeople = Nothing
         Dim vInvalid As String
-        Dim vTotalDays As Long = 0
 
         vInvalid = ""
 
@@ -549,7 +541,6 @@ Partial Public Class ucSeltaNia
     Private Sub butImportGeneralContactImport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butImportGeneralContactImport.Click
         Dim vGC As classGeneralContact = Nothing
         Dim vbAns As MsgBoxResult = MsgBoxResult.No
-        Dim vTotalCnt As Integer = 0
         Dim vGeneralContactID As String = ""
         Dim vCatgory As String = ""
 

@@ -15,7 +15,6 @@ Partial Public Class ucSeltaNia
 
         Dim objItemX As ListViewItem = Nothing
         Dim blnNewItem As Boolean
-        Dim intPos As Integer
         Dim strWarningMessage As String
         Dim strKey As String
 
@@ -270,8 +269,6 @@ Partial Public Class ucSeltaNia
     ''' </summary>
     Private Function PreProcessRP(ByVal Fields() As String, Optional ByVal FromUpdate As Boolean = False) As String
 
-        Dim objPeople As classPeople = Nothing
-        Dim lngTemp As Long = 0
         Dim strWarning As String = ""
 
         Try
@@ -343,7 +340,6 @@ Partial Public Class ucSeltaNia
 
         Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         Dim objRP As classResponsibleParty = Nothing
-        Dim lngResPartyID As Integer = 0
         Dim strKey As String = ""
         Dim objItem As ListViewItem
 

@@ -290,7 +290,6 @@ Partial Public Class ucSeltaNia
 
     Private Sub LoadlvActivity()
         Dim LVItems() As ListViewItem = Nothing
-        Dim Activity As classDEImportActivity = Nothing
 
         Try
             ' Skipped while the control is being configured; LoadData is the call that fills it.

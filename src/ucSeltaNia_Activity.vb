@@ -20,7 +20,6 @@ Partial Public Class ucSeltaNia
     Public Sub AddTolvMain(ByVal ActivityCls As classDEImportActivity, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
         Dim lvItem As ListViewItem = Nothing
         Dim AddMode As Boolean = False
-        Dim gridIndex As Integer = 0
         Dim SortCol As String = lvActivity.Columns.Item(0).Name
 
         Try
