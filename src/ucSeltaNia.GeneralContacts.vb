@@ -168,9 +168,7 @@ Partial Public Class ucSeltaNia
             ' Runs in Finally, so the file is opened whenever the writer was created, including
             ' after an error while writing rows.
             If cbAutoOpenGC.Checked AndAlso vWriter IsNot Nothing Then
-                Dim vFullPath As String
-                vFullPath = vExportPath & "\" & vExportFile
-                LaunchProcess(vFullPath, Nothing, False, False, True, Nothing)
+                LaunchProcess(vExportPath & "\" & vExportFile, Nothing, False, False, True, Nothing)
             End If
         End Try
     End Sub

@@ -525,9 +525,7 @@ Partial Public Class ucSeltaNia
             ' Auto-open runs whenever the file was created, even if an error stopped the
             ' export partway.
             If cbAutoOpenRP.Checked = True AndAlso sw IsNot Nothing Then
-                Dim filepath As String = exportFolderPath & "\" & exportFileName
-                Dim p As Process = Nothing
-                MyUtils.DotNetUtils.LaunchProcess(filepath, Nothing, False, False, True, p)
+                MyUtils.DotNetUtils.LaunchProcess(exportFolderPath & "\" & exportFileName, Nothing, False, False, True, Nothing)
             End If
         End Try
 
