@@ -540,7 +540,7 @@ Partial Public Class ucSeltaNia
         Dim vGC As classGeneralContact = Nothing
         Dim vbAns As MsgBoxResult = MsgBoxResult.No
         Dim vGeneralContactID As String = ""
-        Dim vCatgory As String = ""
+        Dim vCategory As String = ""
 
         Try
 
@@ -567,8 +567,8 @@ Partial Public Class ucSeltaNia
                     'Once imported, strike out the font.
                     If vItem.ImageIndex = 0 AndAlso vItem.Font.Strikeout = False Then
                         vGeneralContactID = GetlvSubItem(vItem, "GCID")
-                        vCatgory = GetlvSubItem(vItem, "Category")
-                        vGC.Load(vGeneralContactID, vCatgory)
+                        vCategory = GetlvSubItem(vItem, "Category")
+                        vGC.Load(vGeneralContactID, vCategory)
                         With vGC
                             ' When no record matches the GCID and category, Add starts a new one;
                             ' otherwise the loaded record is overwritten field by field.
@@ -577,7 +577,7 @@ Partial Public Class ucSeltaNia
                             End If
 
                             .GeneralContactID = vGeneralContactID
-                            .Category = vCatgory
+                            .Category = vCategory
                             .GeneralContactType = GetlvSubItem(vItem, "Type")
                             .Company = GetlvSubItem(vItem, "Company")
                             .FirstName = GetlvSubItem(vItem, "FirstName")
