@@ -109,7 +109,7 @@ Partial Public Class ucSeltaNia
 
 #Region "Activity Import"
 
-    Private Sub butImportChargeBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportActivityBrowse.Click
+    Private Sub butImportActivityBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportActivityBrowse.Click
         Dim Result As MsgBoxResult
         Dim SelectedFile As String = ""
 
