@@ -20,7 +20,6 @@ Partial Public Class ucSeltaNia
     Public Sub AddTolvMain(ByVal ActivityCls As classDEImportActivity, ByVal SelectItem As Boolean, ByRef ItemArray() As ListViewItem)
         Dim lvItem As ListViewItem = Nothing
         Dim AddMode As Boolean = False
-        Dim gridIndex As Integer = 0
         Dim SortCol As String = lvActivity.Columns.Item(0).Name
 
         Try
@@ -110,7 +109,7 @@ Partial Public Class ucSeltaNia
 
 #Region "Activity Import"
 
-    Private Sub butImportChargeBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportActivityBrowse.Click
+    Private Sub butImportActivityBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportActivityBrowse.Click
         Dim Result As MsgBoxResult
         Dim SelectedFile As String = ""
 
@@ -309,7 +308,7 @@ Partial Public Class ucSeltaNia
 
     Private Function GetActivityImportField(ByRef WhichField As String, ByVal Fields() As String) As String
         Dim Result As String = ""
-        Dim lvColdNum As Integer = 0
+        Dim lvColNum As Integer = 0
 
         Try
 
@@ -317,8 +316,8 @@ Partial Public Class ucSeltaNia
             ' up for a format must match that file's layout. A missing column or a short row
             ' yields "".
             If lvActivity.Columns.ContainsKey(WhichField) Then
-                lvColdNum = lvActivity.Columns(WhichField).Index
-                If Fields.Length > lvColdNum Then Result = Fields(lvColdNum)
+                lvColNum = lvActivity.Columns(WhichField).Index
+                If Fields.Length > lvColNum Then Result = Fields(lvColNum)
             End If
 
         Catch ex As Exception
@@ -340,7 +339,7 @@ Partial Public Class ucSeltaNia
             DEActivity.ImportErrors = ""
 
             ' A blank amount becomes 0 so the Contains and arithmetic below always have a value.
-            If String.IsNullOrWhiteSpace(DEActivity.ActivityAmount) Then DEActivity.ActivityAmount = CInt(0)
+            If String.IsNullOrWhiteSpace(DEActivity.ActivityAmount) Then DEActivity.ActivityAmount = 0
             If combImportActivityFormat.Text = "BizLog" AndAlso Not FromUpdate Then
                 If DEActivity.ActivityAmount.Contains(":") Then
                     Pieces = DEActivity.ActivityAmount.Split(":"c)
@@ -353,7 +352,7 @@ Partial Public Class ucSeltaNia
                         If Not String.IsNullOrWhiteSpace(Pieces(0)) Then
                             DEActivity.ActivityAmount = Pieces(0)
                         Else
-                            DEActivity.ActivityAmount = CInt(0)
+                            DEActivity.ActivityAmount = 0
                         End If
                         If Not String.IsNullOrWhiteSpace(Pieces(1)) AndAlso Convert.ToInt32(Pieces(1)) > 0 Then
                             DEActivity.ActivityAmount += 1
@@ -361,7 +360,7 @@ Partial Public Class ucSeltaNia
                     End If
                 Else
                     ' A BizLog amount with no colon counts as one minute, whatever its value.
-                    DEActivity.ActivityAmount = CInt(1)
+                    DEActivity.ActivityAmount = 1
                 End If
             ElseIf combImportActivityFormat.Text = "Chromata" Then
                 If Not FromUpdate Then
@@ -378,7 +377,7 @@ Partial Public Class ucSeltaNia
                         ' Other formats read "h:mm" as minutes, so "1:30" becomes 90.
                         DEActivity.ActivityAmount = Convert.ToInt32(Pieces(0)) * 60
                     Else
-                        DEActivity.ActivityAmount = CInt(0)
+                        DEActivity.ActivityAmount = 0
                     End If
                     If Not String.IsNullOrWhiteSpace(Pieces(1)) Then DEActivity.ActivityAmount += Convert.ToInt32(Pieces(1))
                 End If

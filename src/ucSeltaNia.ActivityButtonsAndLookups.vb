@@ -41,7 +41,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("You must select either New Client, Provider and/Or Activity with which to update Selected Activities", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Update Selected Activities?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Update Selected Activities?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 activity = New classDEImportActivity(gDBConnection)
                 people = New classPeople(gDBConnection)
@@ -90,7 +90,6 @@ Partial Public Class ucSeltaNia
         Dim result As MsgBoxResult = MsgBoxResult.No
         Dim listActivity As classDEImportActivity = Nothing
         Dim listImportFile As classDEImportFile = Nothing
-        Dim skipCount As Integer = 0
         Dim da As OdbcDataAdapter = Nothing
         Dim importActivityLog As DataTable = New DataTable
         Dim row As DataRow = Nothing
@@ -104,7 +103,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("No Activities Available For Adding", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Add All Valid Activities Into BELNEREN Activity Log?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Add All Valid Activities Into BELNEREN Activity Log?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
                 ' The connection stays open for the whole loop and is closed in Finally, even if a
@@ -188,7 +187,6 @@ Partial Public Class ucSeltaNia
                                     listImportFile.Save()
                                 Else
                                     item.ImageIndex = 1
-                                    skipCount += 1
                                 End If
                             End If
                         End If
@@ -219,7 +217,7 @@ Partial Public Class ucSeltaNia
                 MsgBox("No Activities Selected For Removal", MsgBoxStyle.Information, gMsgTitle)
                 Exit Sub
             End If
-            result = MsgBox("Remove All Selected Activities From Temporary Activity Log Table?", CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), gMsgTitle)
+            result = MsgBox("Remove All Selected Activities From Temporary Activity Log Table?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
             If result = MsgBoxResult.Yes Then
                 activity = New classDEImportActivity(gDBConnection)
                 For Each lvItem As ListViewItem In Me.lvActivity.SelectedItems
@@ -237,8 +235,8 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Function ParseLine(Line As String, Delimiter As String) As String()
-        Dim sca As New List(Of String)
-        Dim sLine As String = ""
+        Dim fieldList As New List(Of String)
+        Dim sField As String = ""
         Dim bInQuotes As Boolean = False
         Try
             ' Quotes only toggle the in-quotes state and are dropped from the output; delimiters
@@ -248,16 +246,16 @@ Partial Public Class ucSeltaNia
                 If car = ControlChars.Quote Then
                     bInQuotes = Not bInQuotes
                 ElseIf CStr(car) = Delimiter And Not bInQuotes Then
-                    sca.Add(sLine) : sLine = ""
+                    fieldList.Add(sField) : sField = ""
                 Else
-                    sLine &= car
+                    sField &= car
                 End If
             Next
-            sca.Add(sLine)
+            fieldList.Add(sField)
         Catch ex As Exception
             Throw
         End Try
-        Return sca.ToArray
+        Return fieldList.ToArray
     End Function
 
     Private Sub LoadProvComb(CombCtrl As ComboBox)

@@ -52,10 +52,10 @@ Partial Public Class ucSeltaNia
         Dim vDR As OdbcDataReader
         Dim vSQL As String
         Dim vWriter As StreamWriter = Nothing
-        Dim vLogPath As String = ""
-        Dim vLogFile As String
+        Dim vExportPath As String = ""
+        Dim vExportFile As String
 
-        vCmd = Nothing : vDR = Nothing : vSQL = "" : vLogFile = ""
+        vCmd = Nothing : vDR = Nothing : vSQL = "" : vExportFile = ""
 
         Dim vRowLine As String = ""
 
@@ -65,10 +65,10 @@ Partial Public Class ucSeltaNia
             vbAns = MsgBox("This will export General Contacts to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
             If vbAns = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
-                vLogPath = Path.GetFullPath(Me.tbExportFolderGeneralContacts.Text)
-                vLogFile = If(System.IO.Directory.Exists(vLogPath), "", Path.GetFileName(vLogPath))
-                If vLogFile.Contains(".") Then vLogPath = Path.GetDirectoryName(vLogPath)
-                If System.IO.Directory.Exists(vLogPath) = False Then
+                vExportPath = Path.GetFullPath(Me.tbExportFolderGeneralContacts.Text)
+                vExportFile = If(System.IO.Directory.Exists(vExportPath), "", Path.GetFileName(vExportPath))
+                If vExportFile.Contains(".") Then vExportPath = Path.GetDirectoryName(vExportPath)
+                If System.IO.Directory.Exists(vExportPath) = False Then
                     MsgBox("Please specify a valid Export Folder", MsgBoxStyle.Information, gMsgTitle)
                     Exit Sub
                 End If
@@ -76,8 +76,8 @@ Partial Public Class ucSeltaNia
                 ' Only a last path segment containing a dot, of a path that is not an existing
                 ' folder, is kept as the file name. Anything else writes BELNEREN_GC_Export.csv
                 ' into the folder.
-                If vLogFile = "" OrElse vLogFile.Contains(".") = False Then
-                    vLogFile = "BELNEREN_GC_Export.csv"
+                If vExportFile = "" OrElse vExportFile.Contains(".") = False Then
+                    vExportFile = "BELNEREN_GC_Export.csv"
                 End If
 
 
@@ -120,7 +120,7 @@ Partial Public Class ucSeltaNia
                 End If
                 vDR = vCmd.ExecuteReader()
 
-                vWriter = New StreamWriter(vLogPath & "\" & vLogFile)
+                vWriter = New StreamWriter(vExportPath & "\" & vExportFile)
 
                 vRowLine = ""
                 'write header
@@ -168,9 +168,7 @@ Partial Public Class ucSeltaNia
             ' Runs in Finally, so the file is opened whenever the writer was created, including
             ' after an error while writing rows.
             If cbAutoOpenGC.Checked AndAlso vWriter IsNot Nothing Then
-                Dim vFullPath As String
-                vFullPath = vLogPath & "\" & vLogFile
-                LaunchProcess(vFullPath, Nothing, False, False, True, Nothing)
+                LaunchProcess(vExportPath & "\" & vExportFile, Nothing, False, False, True, Nothing)
             End If
         End Try
     End Sub
@@ -202,8 +200,6 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Sub SetuplvGeneralContact()
-        Dim vColHead As ColumnHeader = Nothing
-        Dim vCustomizeCols() As String = Nothing
 
         Try
             mLvCtrlGeneralContactCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -219,8 +215,6 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Sub SetuplvImportRP()
-        Dim vColHead As ColumnHeader = Nothing
-        Dim vCustomizeCols() As String = Nothing
 
         Try
             mLvCtrlImportRPCls = New classListViewCtrlSetup(gDBConnection, gTablePrefix)
@@ -240,11 +234,9 @@ Partial Public Class ucSeltaNia
         Dim vSortColumn As String
         Dim nItem As ListViewItem = Nothing
         Dim vInvalid As String
-        Dim vDoEvents As Integer = Nothing
 
         vNewItem = False
         vSortColumn = lvImportGeneralContact.Columns.Item(0).Name
-        vDoEvents = 0
         vInvalid = ""
 
         Try
@@ -458,9 +450,7 @@ Partial Public Class ucSeltaNia
     End Sub
 
     Private Function PreProcessGeneralContact(ByVal Fields() As String, Optional ByVal FromUpdate As Boolean = False) As String
-        Dim vPerson As classPeople = Nothing
         Dim vInvalid As String
-        Dim vTotalDays As Long = 0
 
         vInvalid = ""
 
@@ -549,9 +539,8 @@ Partial Public Class ucSeltaNia
     Private Sub butImportGeneralContactImport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butImportGeneralContactImport.Click
         Dim vGC As classGeneralContact = Nothing
         Dim vbAns As MsgBoxResult = MsgBoxResult.No
-        Dim vTotalCnt As Integer = 0
         Dim vGeneralContactID As String = ""
-        Dim vCatgory As String = ""
+        Dim vCategory As String = ""
 
         Try
 
@@ -578,8 +567,8 @@ Partial Public Class ucSeltaNia
                     'Once imported, strike out the font.
                     If vItem.ImageIndex = 0 AndAlso vItem.Font.Strikeout = False Then
                         vGeneralContactID = GetlvSubItem(vItem, "GCID")
-                        vCatgory = GetlvSubItem(vItem, "Category")
-                        vGC.Load(vGeneralContactID, vCatgory)
+                        vCategory = GetlvSubItem(vItem, "Category")
+                        vGC.Load(vGeneralContactID, vCategory)
                         With vGC
                             ' When no record matches the GCID and category, Add starts a new one;
                             ' otherwise the loaded record is overwritten field by field.
@@ -588,7 +577,7 @@ Partial Public Class ucSeltaNia
                             End If
 
                             .GeneralContactID = vGeneralContactID
-                            .Category = vCatgory
+                            .Category = vCategory
                             .GeneralContactType = GetlvSubItem(vItem, "Type")
                             .Company = GetlvSubItem(vItem, "Company")
                             .FirstName = GetlvSubItem(vItem, "FirstName")

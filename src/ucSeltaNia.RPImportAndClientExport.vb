@@ -15,7 +15,6 @@ Partial Public Class ucSeltaNia
 
         Dim objItemX As ListViewItem = Nothing
         Dim blnNewItem As Boolean
-        Dim intPos As Integer
         Dim strWarningMessage As String
         Dim strKey As String
 
@@ -41,7 +40,7 @@ Partial Public Class ucSeltaNia
             Else
             End If
 
-            lvib.mControl = objItemX 'Protects the Imported Items from being edited
+            mImportedRP.Item = objItemX 'Protects the Imported Items from being edited
 
             LVCtrl.SetlvSubItem(objItemX, "RPID", Fields(0), strKey, MyUtils.ListViewItemFormatType.None)
             LVCtrl.SetlvSubItem(objItemX, "Type", Fields(1), strKey, MyUtils.ListViewItemFormatType.None)
@@ -270,8 +269,6 @@ Partial Public Class ucSeltaNia
     ''' </summary>
     Private Function PreProcessRP(ByVal Fields() As String, Optional ByVal FromUpdate As Boolean = False) As String
 
-        Dim objPeople As classPeople = Nothing
-        Dim lngTemp As Long = 0
         Dim strWarning As String = ""
 
         Try
@@ -292,7 +289,7 @@ Partial Public Class ucSeltaNia
 
     Private Sub butlvImportRPUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butlvImportRPUpdate.Click
 
-        Dim blueRPType As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         ' Four slots, but only RPID and Type are filled. The target rows already exist, so
         ' AddTolvRP reads no other field.
         Dim strReplace(3) As String
@@ -311,9 +308,9 @@ Partial Public Class ucSeltaNia
             Else
             End If
 
-            blueRPType = MsgBox("Update Selected Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("Update Selected Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blueRPType = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
 
                 For Each objItemX In lvImportRP.SelectedItems
                     strReplace(0) = objItemX.Name
@@ -341,9 +338,8 @@ Partial Public Class ucSeltaNia
 
     Private Sub butImportRPImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butImportRPImport.Click
 
-        Dim blnImport As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         Dim objRP As classResponsibleParty = Nothing
-        Dim lngResPartyID As Integer = 0
         Dim strKey As String = ""
         Dim objItem As ListViewItem
 
@@ -359,9 +355,9 @@ Partial Public Class ucSeltaNia
                 Exit Sub
             End If
 
-            blnImport = MsgBox("Import All Valid Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("Import All Valid Responsible Parties?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blnImport = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
 
                 Me.Cursor = Cursors.WaitCursor
                 ' One record object is reused for every row. LoadByID reloads it before each row's
@@ -508,7 +504,7 @@ Partial Public Class ucSeltaNia
 
     Public Sub ExportClient()
 
-        Dim blnReturn As MsgBoxResult = MsgBoxResult.No
+        Dim dlgResults As MsgBoxResult = MsgBoxResult.No
         Dim objCmd As OdbcCommand = Nothing
         Dim objReader As OdbcDataReader = Nothing
         Dim strCommand As String = ""
@@ -520,9 +516,9 @@ Partial Public Class ucSeltaNia
         Dim objField As Object = Nothing
 
         Try
-            blnReturn = MsgBox("This will export Clients to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
+            dlgResults = MsgBox("This will export Clients to the selected folder. Continue?", MsgBoxStyle.YesNo, gMsgTitle)
 
-            If blnReturn = MsgBoxResult.Yes Then
+            If dlgResults = MsgBoxResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
                 strFolder = System.IO.Path.GetFullPath(tbExportFolderClient.Text)
                 ' Only a last path segment containing a dot, of a path that is not an existing
