@@ -7,7 +7,7 @@ Imports System.Data.Odbc
 Public Class classUserSecurity
     Private mSettingCls As classSetting = Nothing
     Private mTmpResult As Object = Nothing
-    Private TmpResultStr As String
+    Private mAllowDDQuickAdd As String
 
     Public Sub New(ByVal DBConString As String, ByVal User_ID As String)
         Try
@@ -27,25 +27,25 @@ Public Class classUserSecurity
 
     Public Property AllowDDQuickAdd() As Boolean
         Get
-            ' TmpResultStr keeps the value for this instance, so the setting is read from storage
-            ' only on the first Get after construction or a Set.
-            If TmpResultStr Is Nothing Then
+            ' mAllowDDQuickAdd keeps the value for this instance, so the setting is read from
+            ' storage only on the first Get after construction or a Set.
+            If mAllowDDQuickAdd Is Nothing Then
                 ' The section name is the type name without "class", so here it is "UserSecurity".
                 mTmpResult = mSettingCls(Me.GetType.Name.Replace("class", ""), "AllowDDQuickAdd", SettingValueType.Numeric)
                 If mTmpResult Is Nothing Then
                     ' When no value is stored, quick adds are allowed by default.
-                    TmpResultStr = True
+                    mAllowDDQuickAdd = True
                 Else
-                    TmpResultStr = Convert.ToBoolean(mTmpResult)
+                    mAllowDDQuickAdd = Convert.ToBoolean(mTmpResult)
                 End If
             End If
 
             ' The cached value is held as text and converted back to Boolean here.
-            Return TmpResultStr
+            Return mAllowDDQuickAdd
         End Get
         Set(ByVal value As Boolean)
             mSettingCls(Me.GetType.Name.Replace("class", ""), "AllowDDQuickAdd", SettingValueType.Numeric) = value
-            TmpResultStr = Nothing
+            mAllowDDQuickAdd = Nothing
         End Set
     End Property
 
