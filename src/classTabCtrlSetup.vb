@@ -108,13 +108,13 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
     End Sub
 
     Public Sub CopyToUser(ByVal User_ID As String)
-        Dim CtrlInstanceName As classTabCtrlSetup = Nothing
+        Dim LocalCls As classTabCtrlSetup = Nothing
 
         Try
-            CtrlInstanceName = New classTabCtrlSetup(mDBCon, gTablePrefix)
+            LocalCls = New classTabCtrlSetup(mDBCon, gTablePrefix)
             ' This copies only the rows GetNext still returns from the current position.
             While GetNext()
-                With CtrlInstanceName
+                With LocalCls
                     .Add(True)
                     .Enabled = Enabled
                     .MultiLine = MultiLine
@@ -130,7 +130,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
         Catch ex As Exception
             Throw
         Finally
-            DisposeObject(CtrlInstanceName)
+            DisposeObject(LocalCls)
         End Try
     End Sub
 
