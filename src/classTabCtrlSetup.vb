@@ -136,8 +136,8 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
 
     Public Sub SetupTabCtrl(ByVal TabCtrl As TabControl, ByVal CMSCtrl As ContextMenuStrip, ByVal OnClick As EventHandler, Optional ByVal HiddenPages As TabControl = Nothing)
         Dim tsmiCustomize As ToolStripMenuItem = Nothing
-        Dim tsmiPage As TabPage = Nothing
-        Dim lstHiddenPages As New Collection
+        Dim CurrPage As TabPage = Nothing
+        Dim lstShownPages As New Collection
 
         Try
             InitializeCustomizeMenu(CMSCtrl, OnClick)
@@ -167,9 +167,9 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                     ElseIf TabCtrl.TabPages.ContainsKey(PageName) Then
                         ' Keyed by PageName, so a duplicate page name in the rows raises an error,
                         ' which DisplayError reports.
-                        lstHiddenPages.Add(TabCtrl.TabPages(PageName), PageName)
+                        lstShownPages.Add(TabCtrl.TabPages(PageName), PageName)
                     Else
-                        lstHiddenPages.Add(HiddenPages.TabPages(PageName), PageName)
+                        lstShownPages.Add(HiddenPages.TabPages(PageName), PageName)
                         HiddenPages.TabPages.RemoveByKey(PageName)
                     End If
                 Else
@@ -178,9 +178,9 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                     If Enabled Then
                         Dim Pageitem As New ToolStripMenuItem(PageText, Nothing, OnClick, PageName)
                         If Visible Then
-                            tsmiPage = New TabPage(PageText)
-                            tsmiPage.Name = PageName
-                            TabCtrl.TabPages.Add(tsmiPage)
+                            CurrPage = New TabPage(PageText)
+                            CurrPage.Name = PageName
+                            TabCtrl.TabPages.Add(CurrPage)
                             Pageitem.Checked = True
                         Else
                             Pageitem.Checked = False
@@ -195,10 +195,10 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
             ' Clearing and re-adding puts the visible pages in PageOrder sequence.
             If Not HiddenPages Is Nothing Then
                 TabCtrl.TabPages.Clear()
-                For Each tsmiPage In lstHiddenPages
-                    TabCtrl.TabPages.Add(tsmiPage)
+                For Each CurrPage In lstShownPages
+                    TabCtrl.TabPages.Add(CurrPage)
 
-                    Dim tsmiCustPage As New ToolStripMenuItem(tsmiPage.Text, Nothing, OnClick, tsmiPage.Name)
+                    Dim tsmiCustPage As New ToolStripMenuItem(CurrPage.Text, Nothing, OnClick, CurrPage.Name)
                     tsmiCustPage.Checked = Not HiddenPages.TabPages.ContainsKey(PageName)
 
                     tsmiCustomize.DropDownItems.Add(tsmiCustPage)
