@@ -263,7 +263,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
     End Sub
 
     Public Sub ResetToDefaults()
-        Dim lstHiddenPages As New Collection
+        Dim lstDisabledPages As New Collection
         Dim loopTabCtrl As classTabCtrlSetup = Nothing
         ' Captured before any delete, because once no record is valid TabControl returns None.
         Dim tblTabCtrl As modDeclarations.MyTabControls = TabControl
@@ -274,11 +274,11 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
             ' reloaded.
             If UserID = gUserID Then
                 While GetNext()
-                    If Not Enabled Then lstHiddenPages.Add(PageName, PageName)
+                    If Not Enabled Then lstDisabledPages.Add(PageName, PageName)
                 End While
                 ' With no disabled pages, the user's rows are deleted and the defaults reloaded.
                 ' Otherwise the rows are overwritten so disabled pages stay disabled.
-                If lstHiddenPages.Count = 0 Then                    'Just reset TabCtrl Settings to Defaults
+                If lstDisabledPages.Count = 0 Then                  'Just reset TabCtrl Settings to Defaults
                     MyBase.DeleteAll()                              'Delete all user TabCtrlSetup records
                     LoadAll(tblTabCtrl, "")    'Reload default settings
                 Else
@@ -297,7 +297,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                             Visible = .Visible
                             Enabled = .Enabled
                         End With
-                        If lstHiddenPages.Contains(loopTabCtrl.PageName) Then Enabled = False
+                        If lstDisabledPages.Contains(loopTabCtrl.PageName) Then Enabled = False
                         Save()
                     End While
                 End If
