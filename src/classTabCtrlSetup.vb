@@ -214,7 +214,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
 
     Private Sub InitializeCustomizeMenu(ByVal CMSCtrl As ContextMenuStrip, ByVal OnClick As EventHandler)
         Dim tsmiCustomize As ToolStripMenuItem = Nothing
-        Dim Pageitem As ToolStripMenuItem = Nothing
+        Dim tsmiCustItem As ToolStripMenuItem = Nothing
         Dim tsmiSeperator As ToolStripSeparator = Nothing
 
         Try
@@ -233,31 +233,31 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
 
             ' Each item's Name is set to the enum name so the click handler can find it. The
             ' separator names come from the enum too.
-            For Each strValue As TabCustomizeItems In System.Enum.GetValues(GetType(TabCustomizeItems))
-                If strValue.ToString.StartsWith("Sep") Then
+            For Each CustItem As TabCustomizeItems In System.Enum.GetValues(GetType(TabCustomizeItems))
+                If CustItem.ToString.StartsWith("Sep") Then
                     tsmiSeperator = New ToolStripSeparator
-                    tsmiSeperator.Name = strValue.ToString
-                    Pageitem = Nothing
+                    tsmiSeperator.Name = CustItem.ToString
+                    tsmiCustItem = Nothing
                 Else
-                    Pageitem = New ToolStripMenuItem(ParseByCase(strValue.ToString, False), Nothing, OnClick, strValue.ToString)
+                    tsmiCustItem = New ToolStripMenuItem(ParseByCase(CustItem.ToString, False), Nothing, OnClick, CustItem.ToString)
                     tsmiSeperator = Nothing
                 End If
 
-                Select Case strValue
+                Select Case CustItem
                     Case TabCustomizeItems.MultiLine
-                        Pageitem.Checked = MultiLine
+                        tsmiCustItem.Checked = MultiLine
                 End Select
-                If Pageitem Is Nothing Then
+                If tsmiCustItem Is Nothing Then
                     tsmiCustomize.DropDownItems.Add(tsmiSeperator)
                 Else
-                    tsmiCustomize.DropDownItems.Add(Pageitem)
+                    tsmiCustomize.DropDownItems.Add(tsmiCustItem)
                 End If
             Next
         Catch ex As Exception
             DisplayError(ex, True)
         Finally
             tsmiCustomize = Nothing
-            Pageitem = Nothing
+            tsmiCustItem = Nothing
             tsmiSeperator = Nothing
         End Try
     End Sub
