@@ -426,15 +426,15 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
     Public Shared Sub tsmiCustomize_Click(ByVal sender As Object, ByVal e As System.EventArgs, ByVal TabCtrl As TabControl, ByVal TabCtrlCls As classTabCtrlSetup, ByRef SetupTabPage As Boolean, ByRef SetupTabCtrl As Boolean, ByRef UpdateSettings As Boolean)
         Dim ClickItem As ToolStripItem = DirectCast(sender, ToolStripItem)
         Dim tsmiPage As ToolStripMenuItem = Nothing
-        Dim tsmiCustomize As TabCustomizeItems
+        Dim TabCust As TabCustomizeItems
 
         Try
             ' Customize commands share the menu with page items. They are told apart only by their
             ' names matching TabCustomizeItems.
-            If [Enum].GetNames(tsmiCustomize.GetType).Contains(ClickItem.Name) Then     'Must then be Init Customize Items
+            If [Enum].GetNames(TabCust.GetType).Contains(ClickItem.Name) Then     'Must then be Init Customize Items
                 tsmiPage = DirectCast(sender, ToolStripMenuItem)
-                tsmiCustomize = CType(StringToEnum(tsmiCustomize.GetType, ClickItem.Name), TabCustomizeItems)
-                Select Case tsmiCustomize
+                TabCust = CType(StringToEnum(TabCust.GetType, ClickItem.Name), TabCustomizeItems)
+                Select Case TabCust
                     Case TabCustomizeItems.MultiLine
                         tsmiPage.Checked = Not tsmiPage.Checked
                         TabCtrl.Multiline = tsmiPage.Checked
