@@ -57,7 +57,7 @@ Public Class classUserBELNERENDashboardFinancial
                 ' Enum.Parse ignores case and also accepts numeric text. A number outside the
                 ' defined members passes through unchecked, while an unknown name throws and falls
                 ' back to Clients. Renaming a member therefore resets saved choices to Clients.
-                Return CType(CInt([Enum].Parse(GetType(ucDashboard.FinancialTypes), mTmpResult.ToString, True)), ucDashboard.FinancialTypes)
+                Return CType([Enum].Parse(GetType(ucDashboard.FinancialTypes), mTmpResult.ToString, True), ucDashboard.FinancialTypes)
 
             Catch ex As Exception
                 Return ucDashboard.FinancialTypes.Clients

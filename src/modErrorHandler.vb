@@ -88,7 +88,7 @@ Module modErrorHandler
             ' takes precedence, so Data entries are not shown then.
             If Excep.Source IsNot Nothing AndAlso Excep.Source.Length >= 3 AndAlso _
                 Excep.Source.Substring(0, 3).ToUpper = "AI-" Then
-                LocalMessage = LocalMessage & vbCrLf & vbCrLf & "Additional:" & vbCrLf & Excep.Source.ToString.Substring(3)
+                LocalMessage = LocalMessage & vbCrLf & vbCrLf & "Additional:" & vbCrLf & Excep.Source.Substring(3)
             ElseIf Excep.Data.Count > 0 Then   'is this what we stuff in the data
                 LocalMessage &= vbCrLf & "Additional:"
                 MyEnumerator = Excep.Data.GetEnumerator
