@@ -78,15 +78,13 @@ Public Class classSettingsBackup
 
     Public Property WarningDays() As Int32
         Get
-            Dim lWarningDays As Int64 = 0
             Try
                 mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "WarningDays", SettingValueType.Numeric)
                 ' If nothing is stored, the warning period defaults to 1 day.
                 If mTmpResult Is Nothing Then Return 1
                 ' CInt throws on a value outside Int32. The catch then shows the error and
                 ' returns 1.
-                lWarningDays = CInt(mTmpResult)
-                Return lWarningDays
+                Return CInt(mTmpResult)
             Catch ex As Exception
                 DisplayError(ex, True)
                 Return 1
@@ -99,13 +97,11 @@ Public Class classSettingsBackup
 
     Public Property BackupsToKeep() As Int32
         Get
-            Dim lBackupsToKeep As Int64 = 0
             Try
                 mTmpResult = mSettingCls.Value(Me.GetType.Name.Replace("class", ""), "BackupsToKeep", SettingValueType.Numeric)
                 ' If nothing is stored, the count defaults to 0.
                 If mTmpResult Is Nothing Then Return 0
-                lBackupsToKeep = CInt(mTmpResult)
-                Return lBackupsToKeep
+                Return CInt(mTmpResult)
             Catch ex As Exception
                 ' On a read or conversion error the error is shown and 0 is returned.
                 DisplayError(ex, True)

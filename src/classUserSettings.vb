@@ -359,8 +359,7 @@ Public Class classUserCustomSettings
                 Return TheForm.Size
             Else
 
-                Dim tmpStr As String = mTmpResult.ToString()
-                Dim tmpParts As String() = tmpStr.Split(","c)
+                Dim tmpParts As String() = mTmpResult.ToString().Split(","c)
                 ' This parse expects the Size.ToString layout. For example, "{Width=800,
                 ' Height=600}" splits on the comma into "{Width=800" and " Height=600}", giving
                 ' 800 and 600. There is no Try here, so text in any other layout raises an error
