@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class classUserBELNERENActivityWriteOff
 
-    Private Shadows mTmpResult As Object = Nothing
+    Private mTmpResult As Object = Nothing
 
     Private mSettingCls As classSetting = Nothing
 

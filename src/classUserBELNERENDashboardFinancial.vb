@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class classUserBELNERENDashboardFinancial
 
-    Private Shadows mTmpResult As Object = Nothing
+    Private mTmpResult As Object = Nothing
     Private mSettingCls As classSetting = Nothing
     Public Sub New(ByVal DBConString As String, ByVal User_ID As String)
 

@@ -5,7 +5,7 @@
 ''' caller.
 ''' </summary>
 Public Class classUserSeltaNia
-    Private Shadows mTmpResult As Object = Nothing
+    Private mTmpResult As Object = Nothing
 
     Private mSettingCls As classSetting = Nothing
 
