@@ -148,7 +148,6 @@ Public Class classListViewCtrlSetup
                 'Loop Through the List of Header Columns
                 While GetNext()
                     .Add(True)
-                    .Enabled = Enabled
                     .ColumnAlignment = ColumnAlignment
                     .ColumnName = ColumnName
                     .ColumnOrder = ColumnOrder
