@@ -178,13 +178,13 @@ Public Class classListViewCtrlSetup
             If CMSCtrl IsNot Nothing Then
                 ' Built first so that tsmiCustomize exists before the column entries are added to
                 ' it.
-                InitializeCustomizeMenu(CMSCtrl, (OnClick))
+                InitializeCustomizeMenu(CMSCtrl, OnClick)
                 tsmiCustomize = CType(CMSCtrl.Items.Item("tsmiCustomize"), ToolStripMenuItem)
             End If
 
             mLVName = LVCtrl.Name
 
-            LVCtrl.ContextMenuStrip = (CMSCtrl)
+            LVCtrl.ContextMenuStrip = CMSCtrl
             With LVCtrl
                 .AllowColumnReorder = True
                 .FullRowSelect = True
@@ -321,7 +321,7 @@ Public Class classListViewCtrlSetup
                     DeleteAll(TempLV, TempUID)
                     ' With no default rows, the user's rows are rebuilt from the rows stored under
                     ' "_" plus the user ID.
-                    LoadAll(TempLV, ("_" & TempUID))
+                    LoadAll(TempLV, "_" & TempUID)
                     CopyToUser(TempUID)
                     Exit Sub
                 End If
