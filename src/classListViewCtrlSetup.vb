@@ -235,7 +235,6 @@ Public Class classListViewCtrlSetup
         Dim LVMenu As ToolStripMenuItem = Nothing
         Dim LVMenuComb As ToolStripComboBox = Nothing
         Dim LVSubMenu As ToolStripMenuItem = Nothing
-        Dim LVSubMenuComb As ToolStripComboBox = Nothing
         Dim LVSep As ToolStripSeparator = Nothing
 
         Dim State As LVCustomizeItems
