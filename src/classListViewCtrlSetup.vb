@@ -300,7 +300,7 @@ Public Class classListViewCtrlSetup
     End Sub
 
     Public Sub ResetToDefaults()
-        Dim NewColCollection As New Collection
+        Dim DisabledColNames As New Collection
         ' Captured before the GetNext loop. The ListViewControl getter returns None once there is
         ' no current record.
         Dim TempListControl As MyListViewControl = ListViewControl
@@ -329,13 +329,13 @@ Public Class classListViewCtrlSetup
                     If Not (Enabled) Then
                         ' Keyed by ColumnName, so two disabled rows with the same name make Add
                         ' throw.
-                        NewColCollection.Add(ColumnName, ColumnName)
+                        DisabledColNames.Add(ColumnName, ColumnName)
                     End If
                 End While
 
                 ' With nothing disabled, the user's rows are deleted and the default rows are
                 ' loaded in their place.
-                If NewColCollection.Count = 0 Then
+                If DisabledColNames.Count = 0 Then
                     GetFirst()
                     MyBase.DeleteAll()
                     LoadAll(TempListControl, "")
@@ -357,7 +357,7 @@ Public Class classListViewCtrlSetup
                             EnabledKey = .EnabledKey
                             Visible = .Visible
                             Enabled = .Enabled
-                            If NewColCollection.Contains(LocalList.ColumnName) Then
+                            If DisabledColNames.Contains(LocalList.ColumnName) Then
                                 Enabled = False
                             End If
                             Save()
