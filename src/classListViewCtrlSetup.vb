@@ -148,7 +148,6 @@ Public Class classListViewCtrlSetup
                 'Loop Through the List of Header Columns
                 While GetNext()
                     .Add(True)
-                    .Enabled = Enabled
                     .ColumnAlignment = ColumnAlignment
                     .ColumnName = ColumnName
                     .ColumnOrder = ColumnOrder
@@ -179,13 +178,13 @@ Public Class classListViewCtrlSetup
             If CMSCtrl IsNot Nothing Then
                 ' Built first so that tsmiCustomize exists before the column entries are added to
                 ' it.
-                InitializeCustomizeMenu(CMSCtrl, (OnClick))
+                InitializeCustomizeMenu(CMSCtrl, OnClick)
                 tsmiCustomize = CType(CMSCtrl.Items.Item("tsmiCustomize"), ToolStripMenuItem)
             End If
 
             mLVName = LVCtrl.Name
 
-            LVCtrl.ContextMenuStrip = (CMSCtrl)
+            LVCtrl.ContextMenuStrip = CMSCtrl
             With LVCtrl
                 .AllowColumnReorder = True
                 .FullRowSelect = True
@@ -236,7 +235,6 @@ Public Class classListViewCtrlSetup
         Dim LVMenu As ToolStripMenuItem = Nothing
         Dim LVMenuComb As ToolStripComboBox = Nothing
         Dim LVSubMenu As ToolStripMenuItem = Nothing
-        Dim LVSubMenuComb As ToolStripComboBox = Nothing
         Dim LVSep As ToolStripSeparator = Nothing
 
         Dim State As LVCustomizeItems
@@ -302,7 +300,7 @@ Public Class classListViewCtrlSetup
     End Sub
 
     Public Sub ResetToDefaults()
-        Dim NewColCollection As New Collection
+        Dim DisabledColNames As New Collection
         ' Captured before the GetNext loop. The ListViewControl getter returns None once there is
         ' no current record.
         Dim TempListControl As MyListViewControl = ListViewControl
@@ -322,7 +320,7 @@ Public Class classListViewCtrlSetup
                     DeleteAll(TempLV, TempUID)
                     ' With no default rows, the user's rows are rebuilt from the rows stored under
                     ' "_" plus the user ID.
-                    LoadAll(TempLV, ("_" & TempUID))
+                    LoadAll(TempLV, "_" & TempUID)
                     CopyToUser(TempUID)
                     Exit Sub
                 End If
@@ -331,13 +329,13 @@ Public Class classListViewCtrlSetup
                     If Not (Enabled) Then
                         ' Keyed by ColumnName, so two disabled rows with the same name make Add
                         ' throw.
-                        NewColCollection.Add(ColumnName, ColumnName)
+                        DisabledColNames.Add(ColumnName, ColumnName)
                     End If
                 End While
 
                 ' With nothing disabled, the user's rows are deleted and the default rows are
                 ' loaded in their place.
-                If NewColCollection.Count = 0 Then
+                If DisabledColNames.Count = 0 Then
                     GetFirst()
                     MyBase.DeleteAll()
                     LoadAll(TempListControl, "")
@@ -359,7 +357,7 @@ Public Class classListViewCtrlSetup
                             EnabledKey = .EnabledKey
                             Visible = .Visible
                             Enabled = .Enabled
-                            If NewColCollection.Contains(LocalList.ColumnName) Then
+                            If DisabledColNames.Contains(LocalList.ColumnName) Then
                                 Enabled = False
                             End If
                             Save()

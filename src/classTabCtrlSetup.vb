@@ -108,13 +108,13 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
     End Sub
 
     Public Sub CopyToUser(ByVal User_ID As String)
-        Dim CtrlInstanceName As classTabCtrlSetup = Nothing
+        Dim LocalCls As classTabCtrlSetup = Nothing
 
         Try
-            CtrlInstanceName = New classTabCtrlSetup(mDBCon, gTablePrefix)
+            LocalCls = New classTabCtrlSetup(mDBCon, gTablePrefix)
             ' This copies only the rows GetNext still returns from the current position.
             While GetNext()
-                With CtrlInstanceName
+                With LocalCls
                     .Add(True)
                     .Enabled = Enabled
                     .MultiLine = MultiLine
@@ -130,14 +130,14 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
         Catch ex As Exception
             Throw
         Finally
-            DisposeObject(CtrlInstanceName)
+            DisposeObject(LocalCls)
         End Try
     End Sub
 
     Public Sub SetupTabCtrl(ByVal TabCtrl As TabControl, ByVal CMSCtrl As ContextMenuStrip, ByVal OnClick As EventHandler, Optional ByVal HiddenPages As TabControl = Nothing)
         Dim tsmiCustomize As ToolStripMenuItem = Nothing
-        Dim tsmiPage As TabPage = Nothing
-        Dim lstHiddenPages As New Collection
+        Dim CurrPage As TabPage = Nothing
+        Dim lstShownPages As New Collection
 
         Try
             InitializeCustomizeMenu(CMSCtrl, OnClick)
@@ -167,9 +167,9 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                     ElseIf TabCtrl.TabPages.ContainsKey(PageName) Then
                         ' Keyed by PageName, so a duplicate page name in the rows raises an error,
                         ' which DisplayError reports.
-                        lstHiddenPages.Add(TabCtrl.TabPages(PageName), PageName)
+                        lstShownPages.Add(TabCtrl.TabPages(PageName), PageName)
                     Else
-                        lstHiddenPages.Add(HiddenPages.TabPages(PageName), PageName)
+                        lstShownPages.Add(HiddenPages.TabPages(PageName), PageName)
                         HiddenPages.TabPages.RemoveByKey(PageName)
                     End If
                 Else
@@ -178,9 +178,9 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                     If Enabled Then
                         Dim Pageitem As New ToolStripMenuItem(PageText, Nothing, OnClick, PageName)
                         If Visible Then
-                            tsmiPage = New TabPage(PageText)
-                            tsmiPage.Name = PageName
-                            TabCtrl.TabPages.Add(tsmiPage)
+                            CurrPage = New TabPage(PageText)
+                            CurrPage.Name = PageName
+                            TabCtrl.TabPages.Add(CurrPage)
                             Pageitem.Checked = True
                         Else
                             Pageitem.Checked = False
@@ -195,10 +195,10 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
             ' Clearing and re-adding puts the visible pages in PageOrder sequence.
             If Not HiddenPages Is Nothing Then
                 TabCtrl.TabPages.Clear()
-                For Each tsmiPage In lstHiddenPages
-                    TabCtrl.TabPages.Add(tsmiPage)
+                For Each CurrPage In lstShownPages
+                    TabCtrl.TabPages.Add(CurrPage)
 
-                    Dim tsmiCustPage As New ToolStripMenuItem(tsmiPage.Text, Nothing, OnClick, tsmiPage.Name)
+                    Dim tsmiCustPage As New ToolStripMenuItem(CurrPage.Text, Nothing, OnClick, CurrPage.Name)
                     tsmiCustPage.Checked = Not HiddenPages.TabPages.ContainsKey(PageName)
 
                     tsmiCustomize.DropDownItems.Add(tsmiCustPage)
@@ -214,7 +214,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
 
     Private Sub InitializeCustomizeMenu(ByVal CMSCtrl As ContextMenuStrip, ByVal OnClick As EventHandler)
         Dim tsmiCustomize As ToolStripMenuItem = Nothing
-        Dim Pageitem As ToolStripMenuItem = Nothing
+        Dim tsmiCustItem As ToolStripMenuItem = Nothing
         Dim tsmiSeperator As ToolStripSeparator = Nothing
 
         Try
@@ -233,37 +233,37 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
 
             ' Each item's Name is set to the enum name so the click handler can find it. The
             ' separator names come from the enum too.
-            For Each strValue As TabCustomizeItems In System.Enum.GetValues(GetType(TabCustomizeItems))
-                If strValue.ToString.StartsWith("Sep") Then
+            For Each CustItem As TabCustomizeItems In System.Enum.GetValues(GetType(TabCustomizeItems))
+                If CustItem.ToString.StartsWith("Sep") Then
                     tsmiSeperator = New ToolStripSeparator
-                    tsmiSeperator.Name = strValue.ToString
-                    Pageitem = Nothing
+                    tsmiSeperator.Name = CustItem.ToString
+                    tsmiCustItem = Nothing
                 Else
-                    Pageitem = New ToolStripMenuItem(ParseByCase(strValue.ToString, False), Nothing, OnClick, strValue.ToString)
+                    tsmiCustItem = New ToolStripMenuItem(ParseByCase(CustItem.ToString, False), Nothing, OnClick, CustItem.ToString)
                     tsmiSeperator = Nothing
                 End If
 
-                Select Case strValue
+                Select Case CustItem
                     Case TabCustomizeItems.MultiLine
-                        Pageitem.Checked = MultiLine
+                        tsmiCustItem.Checked = MultiLine
                 End Select
-                If Pageitem Is Nothing Then
+                If tsmiCustItem Is Nothing Then
                     tsmiCustomize.DropDownItems.Add(tsmiSeperator)
                 Else
-                    tsmiCustomize.DropDownItems.Add(Pageitem)
+                    tsmiCustomize.DropDownItems.Add(tsmiCustItem)
                 End If
             Next
         Catch ex As Exception
             DisplayError(ex, True)
         Finally
             tsmiCustomize = Nothing
-            Pageitem = Nothing
+            tsmiCustItem = Nothing
             tsmiSeperator = Nothing
         End Try
     End Sub
 
     Public Sub ResetToDefaults()
-        Dim lstHiddenPages As New Collection
+        Dim lstDisabledPages As New Collection
         Dim loopTabCtrl As classTabCtrlSetup = Nothing
         ' Captured before any delete, because once no record is valid TabControl returns None.
         Dim tblTabCtrl As modDeclarations.MyTabControls = TabControl
@@ -274,11 +274,11 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
             ' reloaded.
             If UserID = gUserID Then
                 While GetNext()
-                    If Not Enabled Then lstHiddenPages.Add(PageName, PageName)
+                    If Not Enabled Then lstDisabledPages.Add(PageName, PageName)
                 End While
                 ' With no disabled pages, the user's rows are deleted and the defaults reloaded.
                 ' Otherwise the rows are overwritten so disabled pages stay disabled.
-                If lstHiddenPages.Count = 0 Then                    'Just reset TabCtrl Settings to Defaults
+                If lstDisabledPages.Count = 0 Then                  'Just reset TabCtrl Settings to Defaults
                     MyBase.DeleteAll()                              'Delete all user TabCtrlSetup records
                     LoadAll(tblTabCtrl, "")    'Reload default settings
                 Else
@@ -297,7 +297,7 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
                             Visible = .Visible
                             Enabled = .Enabled
                         End With
-                        If lstHiddenPages.Contains(loopTabCtrl.PageName) Then Enabled = False
+                        If lstDisabledPages.Contains(loopTabCtrl.PageName) Then Enabled = False
                         Save()
                     End While
                 End If
@@ -426,15 +426,15 @@ Public Class classTabCtrlSetup  'Note - This table is critical on the Server sid
     Public Shared Sub tsmiCustomize_Click(ByVal sender As Object, ByVal e As System.EventArgs, ByVal TabCtrl As TabControl, ByVal TabCtrlCls As classTabCtrlSetup, ByRef SetupTabPage As Boolean, ByRef SetupTabCtrl As Boolean, ByRef UpdateSettings As Boolean)
         Dim ClickItem As ToolStripItem = DirectCast(sender, ToolStripItem)
         Dim tsmiPage As ToolStripMenuItem = Nothing
-        Dim tsmiCustomize As TabCustomizeItems
+        Dim TabCust As TabCustomizeItems
 
         Try
             ' Customize commands share the menu with page items. They are told apart only by their
             ' names matching TabCustomizeItems.
-            If [Enum].GetNames(tsmiCustomize.GetType).Contains(ClickItem.Name) Then     'Must then be Init Customize Items
+            If [Enum].GetNames(TabCust.GetType).Contains(ClickItem.Name) Then     'Must then be Init Customize Items
                 tsmiPage = DirectCast(sender, ToolStripMenuItem)
-                tsmiCustomize = CType(StringToEnum(tsmiCustomize.GetType, ClickItem.Name), TabCustomizeItems)
-                Select Case tsmiCustomize
+                TabCust = CType(StringToEnum(TabCust.GetType, ClickItem.Name), TabCustomizeItems)
+                Select Case TabCust
                     Case TabCustomizeItems.MultiLine
                         tsmiPage.Checked = Not tsmiPage.Checked
                         TabCtrl.Multiline = tsmiPage.Checked
