@@ -1,5 +1,5 @@
 Imports System.Data.Odbc
-Imports SeltaNia.modDatabase01
+Imports SeltaNia.modDatabaseUpdate
 Imports SeltaNia.MyUtils.MyODBC
 Imports SeltaNia.MyUtils.DotNetUtils
 

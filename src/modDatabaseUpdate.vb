@@ -3,7 +3,7 @@ Imports SeltaNia.MyUtils
 Imports SeltaNia.modDeclarations
 Imports SeltaNia.MyReports
 
-Module modDatabase01
+Module modDatabaseUpdate
     ''' <summary>
     ''' Runs the whole upgrade inside the caller's DBTrans: tables first, then the list view layout
     ''' table and its defaults, then added columns, then data corrections. DBVer is the version the
