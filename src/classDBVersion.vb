@@ -1,9 +1,5 @@
 Imports SeltaNia.MyUtils
 
-Friend Class modDBVersion
-
-End Class
-
 ''' <summary>
 ''' Records each applied schema version as a new row in the prefixed DBVersion table, tagged with
 ''' the running program's product name.
