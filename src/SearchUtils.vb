@@ -232,13 +232,13 @@ Friend Class SearchUtils
             ' above, but it comes back unchanged.
             Select Case Trim(LCase(myCodedValue))
               Case "yesterday"
-                rtnValue = String.Format("{0:MM/dd/yyyy}", DateAdd(DateInterval.Day, -1 + delta, Today))
+                rtnValue = String.Format(gcDate, DateAdd(DateInterval.Day, -1 + delta, Today))
 
               Case "today"
-                rtnValue = String.Format("{0:MM/dd/yyyy}", DateAdd(DateInterval.Day, delta, Today))
+                rtnValue = String.Format(gcDate, DateAdd(DateInterval.Day, delta, Today))
 
               Case "tomorrow"
-                rtnValue = String.Format("{0:MM/dd/yyyy}", DateAdd(DateInterval.Day, 1 + delta, Today))
+                rtnValue = String.Format(gcDate, DateAdd(DateInterval.Day, 1 + delta, Today))
 
             End Select
 
@@ -356,7 +356,7 @@ Friend Class SearchUtils
       ' use the normal operator path.
       If IsDate(FirstDate) AndAlso IsDate(SecondDate) Then
         If ForEnglish Then
-          WhereClause = "Between " & String.Format("{0:MM/dd/yyyy}", CDate(FirstDate)) & " And " & String.Format("{0:MM/dd/yyyy}", CDate(SecondDate))
+          WhereClause = "Between " & String.Format(gcDate, CDate(FirstDate)) & " And " & String.Format(gcDate, CDate(SecondDate))
         Else
           ' Both bounds go through ConfigureValue, so they get the same date literal format as
           ' ordinary date searches.

@@ -160,7 +160,7 @@ Public Class classActivityLog
                 If mRow.Item("ActivityDate") IsNot DBNull.Value Then
                     ' In a custom format, "/" is replaced by the culture's date separator. Under a
                     ' "." separator, 15 March 2024 is shown as 03.15.2024.
-                    Return String.Format("{0:MM/dd/yyyy}", mRow.Item("ActivityDate"))
+                    Return String.Format(gcDate, mRow.Item("ActivityDate"))
                 End If
             End If
             Return ""
@@ -176,7 +176,7 @@ Public Class classActivityLog
                 If mRow.Item("ActivityStarted") IsNot DBNull.Value Then
                     ' Only the time of day is shown, on a 24-hour clock; 2:05 pm reads 14:05. The
                     ' setter stores whatever string it receives.
-                    Return String.Format("{0:HH:mm}", mRow.Item("ActivityStarted"))
+                    Return String.Format(gcTime, mRow.Item("ActivityStarted"))
                 End If
             End If
             Return ""
@@ -190,7 +190,7 @@ Public Class classActivityLog
         Get
             If mValidRecord = True Then
                 If mRow.Item("ActivityEnded") IsNot DBNull.Value Then
-                    Return String.Format("{0:HH:mm}", mRow.Item("ActivityEnded"))
+                    Return String.Format(gcTime, mRow.Item("ActivityEnded"))
                 End If
             End If
             Return ""

@@ -152,7 +152,7 @@ Public Class classActivityLog_List
         Get
             If mValidRecord = True Then
                 If mRow.Item("ActivityDate") IsNot DBNull.Value Then
-                    Return String.Format("{0:MM/dd/yyyy}", mRow.Item("ActivityDate"))
+                    Return String.Format(gcDate, mRow.Item("ActivityDate"))
                 End If
             End If
             Return ""
@@ -163,7 +163,7 @@ Public Class classActivityLog_List
         Get
             If mValidRecord = True Then
                 If mRow.Item("ActivityStarted") IsNot DBNull.Value Then
-                    Return String.Format("{0:HH:mm}", mRow.Item("ActivityStarted"))
+                    Return String.Format(gcTime, mRow.Item("ActivityStarted"))
                 End If
             End If
             Return ""
@@ -174,7 +174,7 @@ Public Class classActivityLog_List
         Get
             If mValidRecord = True Then
                 If mRow.Item("ActivityEnded") IsNot DBNull.Value Then
-                    Return String.Format("{0:HH:mm}", mRow.Item("ActivityEnded"))
+                    Return String.Format(gcTime, mRow.Item("ActivityEnded"))
                 End If
             End If
             Return ""

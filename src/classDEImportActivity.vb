@@ -226,9 +226,9 @@ Public Class classDEImportActivity
                 If Convert.ToDateTime(mRow("ActivityDate")).TimeOfDay <> TimeSpan.Zero Then
                     ' "/" in a custom format is the culture's date separator, so the text
                     ' follows the current culture.
-                    Return String.Format("{0:MM/dd/yyyy HH:mm:ss}", mRow("ActivityDate"))
+                    Return String.Format(gcDateTimeSS, mRow("ActivityDate"))
                 Else
-                    Return String.Format("{0:MM/dd/yyyy}", mRow("ActivityDate"))
+                    Return String.Format(gcDate, mRow("ActivityDate"))
                 End If
             Else
                 Return ""
@@ -244,7 +244,7 @@ Public Class classDEImportActivity
         Get
             If mValidRecord AndAlso mRow("StartTime") IsNot System.DBNull.Value Then
                 ' Shows hours and minutes only; seconds are dropped.
-                Return String.Format("{0:HH:mm}", mRow("StartTime"))
+                Return String.Format(gcTime, mRow("StartTime"))
             Else
                 Return ""
             End If
@@ -258,7 +258,7 @@ Public Class classDEImportActivity
         'EndTime
         Get
             If mValidRecord AndAlso mRow("EndTime") IsNot System.DBNull.Value Then
-                Return String.Format("{0:HH:mm}", mRow("EndTime"))
+                Return String.Format(gcTime, mRow("EndTime"))
             Else
                 Return ""
             End If
@@ -354,7 +354,7 @@ Public Class classDEImportActivity
         'AddedDate
         Get
             If mValidRecord AndAlso mRow("AddedDate") IsNot System.DBNull.Value Then
-                Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("AddedDate"))
+                Return String.Format(gcDateTime, mRow("AddedDate"))
             Else
                 Return ""
             End If

@@ -161,7 +161,7 @@ Public Class classDEImportFile
         Get
             If mValidRecord AndAlso mRow("FileCreatedDate") IsNot System.DBNull.Value Then
                 ' Shows minutes only; seconds stored in the field are not shown.
-                Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("FileCreatedDate"))
+                Return String.Format(gcDateTime, mRow("FileCreatedDate"))
             Else
                 Return ""
             End If

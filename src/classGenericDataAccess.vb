@@ -1146,7 +1146,7 @@ Public MustInherit Class classGenericDataAccess
 	Public Property EnteredDate() As String
 		Get
 			If mValidRecord AndAlso mRow("EnteredDate") IsNot DBNull.Value Then
-				Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("EnteredDate"))
+				Return String.Format(gcDateTime, mRow("EnteredDate"))
 			Else
 				Return ""
 			End If
@@ -1170,7 +1170,7 @@ Public MustInherit Class classGenericDataAccess
 	Public Property ModifiedDate() As String
 		Get
 			If mValidRecord AndAlso mRow("ModifiedDate") IsNot DBNull.Value Then
-				Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("ModifiedDate"))
+				Return String.Format(gcDateTime, mRow("ModifiedDate"))
 			Else
 				Return ""
 			End If

@@ -315,7 +315,7 @@ Public MustInherit Class classGenericDataAccessList
             If mValidRecord = True Then
                 If Not mRow("EnteredDate") Is System.DBNull.Value Then
                     ' This gives month first, a 24-hour clock and no seconds.
-                    Temp = String.Format("{0:MM/dd/yyyy HH:mm}", mRow("EnteredDate"))
+                    Temp = String.Format(gcDateTime, mRow("EnteredDate"))
                 End If
                 Return Temp
             End If
@@ -338,7 +338,7 @@ Public MustInherit Class classGenericDataAccessList
 
             If mValidRecord = True Then
                 If Not mRow("ModifiedDate") Is System.DBNull.Value Then
-                    Temp = String.Format("{0:MM/dd/yyyy HH:mm}", mRow("ModifiedDate"))
+                    Temp = String.Format(gcDateTime, mRow("ModifiedDate"))
                 End If
                 Return Temp
             End If

@@ -284,7 +284,7 @@ Public Class classResponsibleParty
             If mValidRecord = True AndAlso mRow("BirthDate") IsNot System.DBNull.Value Then
                 ' Returned as MM/dd/yyyy text, e.g. a stored 5 March 1970 gives "03/05/1970". The
                 ' setter hands the string to SetDBField as given, without formatting it.
-                Return String.Format("{0:MM/dd/yyyy}", Convert.ToDateTime(mRow("BirthDate")))
+                Return String.Format(gcDate, Convert.ToDateTime(mRow("BirthDate")))
             Else
                 Return ""
             End If
