@@ -308,7 +308,7 @@ Public Class classActivityLog
             If mValidRecord = True Then
                 If mRow.Item("InternalNote") IsNot DBNull.Value Then
                     If UnFormatted = False Then
-                        Return CStr(mRow.Item("InternalNote").ToString)
+                        Return mRow.Item("InternalNote").ToString
                     Else
                         Dim TmpTextBox As New RichTextBox
                         TmpTextBox.Rtf = mRow.Item("InternalNote").ToString

@@ -231,7 +231,7 @@ Public MustInherit Class classGenericDataAccessList
                 ' mid-loop.
                 Application.DoEvents()
                 cv = New classGenericDataAccess.classCombValues
-                If Not DirectCast(mTable, DataTable).Columns.Contains(DisplayMemberColumn) Then
+                If Not mTable.Columns.Contains(DisplayMemberColumn) Then
                     ' A name that is not a column is read instead as a public property of the
                     ' derived class for the current row. A name that is neither fails here.
                     objType = Me.GetType
@@ -241,7 +241,7 @@ Public MustInherit Class classGenericDataAccessList
                     ' CStr throws on a DBNull value, so the columns used must not hold nulls.
                     cv.DisplayMember = CStr(mRow(mTable.Columns(DisplayMemberColumn).Ordinal))
                 End If
-                If Not DirectCast(mTable, DataTable).Columns.Contains(ValueMemberColumn) Then
+                If Not mTable.Columns.Contains(ValueMemberColumn) Then
                     objType = Me.GetType
                     ValMemObj = objType.GetProperty(ValueMemberColumn)
                     cv.ValueMember = CStr(ValMemObj.GetValue(Me, Nothing))
@@ -301,7 +301,7 @@ Public MustInherit Class classGenericDataAccessList
         Get
             Try
                 If mValidRecord = True Then
-                    Return CLng(DirectCast(mTable, DataTable).Rows.Count)
+                    Return mTable.Rows.Count
                 End If
                 Return 0
             Catch ex As Exception
