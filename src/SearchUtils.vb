@@ -481,8 +481,6 @@ Friend Class SearchUtils
   Public Shared Function GenerateSelectionString(ByVal DataType As modSearchField.SearchFieldDataType, ByVal DisplayName As String, ByVal SearchType As String, ByVal Value1 As String, ByVal Value2 As String, ByVal Additional As String) As String
 
     Dim SelectString As String = ""
-    Dim SQLValue1 As String = ""
-    Dim SQLValue2 As String = ""
 
     Try
       ' With ForEnglish set, the DBName is not used and the text reads like "Between 01/01/2024

@@ -434,8 +434,6 @@ Public MustInherit Class classGenericDataAccess
 		Dim Obj As Type = Nothing
 		Dim Prop As PropertyInfo = Nothing
 
-		Dim Val As String = ""
-
 		Try
 			Col = New Collection
 

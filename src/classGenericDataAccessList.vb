@@ -222,7 +222,6 @@ Public MustInherit Class classGenericDataAccessList
         Dim col As Collection = Nothing
         Dim objType As Type = Nothing
 
-        Dim filePath As String = ""
         Try
 
             col = New Collection

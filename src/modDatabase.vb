@@ -6,7 +6,6 @@ Imports SeltaNia.MyUtils.DotNetUtils
 Module modDatabase
     Public Function UpdateDB(ByVal DBCon As OdbcConnection, ByVal UserID As String) As Boolean
         Dim dblDBVersion As Decimal = Nothing
-        Dim cmd As OdbcCommand = Nothing
         Dim trans As OdbcTransaction = Nothing
         Dim dbVer As classDBVersion = Nothing
 

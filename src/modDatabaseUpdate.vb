@@ -13,9 +13,6 @@ Module modDatabaseUpdate
     ''' </summary>
     Friend Sub Update(ByVal DBCon As OdbcConnection, ByVal DBTrans As OdbcTransaction, ByVal DBVer As Decimal)
         Dim objLVCtrl As classListViewCtrlSetup
-        Dim objUtilityReport As MyReports.classReport = Nothing
-        Dim objSearchField As classSearchField = Nothing
-        Dim objTabCtrl As classTabCtrlSetup = Nothing
 
         objLVCtrl = Nothing
         Try
@@ -42,9 +39,6 @@ Module modDatabaseUpdate
             ' A bare Throw keeps the original stack trace. Nothing is committed or rolled back
             ' here; that is left to whoever owns DBTrans.
             Throw
-        Finally
-            DotNetUtils.DisposeObject(objUtilityReport)
-            DotNetUtils.DisposeObject(objSearchField)
         End Try
     End Sub
 

@@ -12,7 +12,6 @@ Module modGlobal
         Dim adpAudit As OdbcDataAdapter = Nothing
         Dim tblAudit As New DataTable
         Dim drwAudit As DataRow = Nothing
-        Dim intLoopCount As Integer = 0
 
         Try
 

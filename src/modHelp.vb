@@ -6,8 +6,6 @@ Module modHelp
 
         Dim ControlName As String = ""
         Dim HelpString As String = ""
-        Dim HelpTitle As String = ""
-        Dim HelpID As String = ""
 
         Try
 
