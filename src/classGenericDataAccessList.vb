@@ -310,13 +310,11 @@ Public MustInherit Class classGenericDataAccessList
     End Property
     Public ReadOnly Property EnteredDate() As String
         Get
-            Dim Temp As String = ""
             If mValidRecord = True Then
                 If Not mRow("EnteredDate") Is System.DBNull.Value Then
                     ' This gives month first, a 24-hour clock and no seconds.
-                    Temp = String.Format(gcDateTime, mRow("EnteredDate"))
+                    Return String.Format(gcDateTime, mRow("EnteredDate"))
                 End If
-                Return Temp
             End If
             Return ""
         End Get
@@ -333,13 +331,10 @@ Public MustInherit Class classGenericDataAccessList
     End Property
     Public ReadOnly Property ModifiedDate() As String
         Get
-            Dim Temp As String = ""
-
             If mValidRecord = True Then
                 If Not mRow("ModifiedDate") Is System.DBNull.Value Then
-                    Temp = String.Format(gcDateTime, mRow("ModifiedDate"))
+                    Return String.Format(gcDateTime, mRow("ModifiedDate"))
                 End If
-                Return Temp
             End If
             Return ""
         End Get

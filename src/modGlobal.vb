@@ -100,9 +100,7 @@ Module modGlobal
     End Sub
     Public Function MyCheckEnabledKey(ByVal LVColumnEnabledKey As String) As Boolean
 
-        Dim MyReturn As Boolean = False
-
-        Return MyReturn
+        Return False
 
 
     End Function
