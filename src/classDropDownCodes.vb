@@ -402,8 +402,8 @@ LeaveAndDoIt:
     Public Overloads Sub LoadAllUserDefined()
         Dim sQ As String = "Select * From " & mTableName
         Try
-            ' Rows from the quick add at 448 carry an empty user ID, so they count as user-defined
-            ' here.
+            ' Rows from the quick add in combDropDownCodeKeyDown carry an empty user ID, so they
+            ' count as user-defined here.
             sQ &= " Where EnteredUserID <> '_System'"
             Load(sQ, False)
         Catch ex As Exception
@@ -438,7 +438,7 @@ LeaveAndDoIt:
 
                 MyUtils.MyODBC.Columns.Add(DBCon, DBTrans, tblName, "DropDownType", OdbcType.VarChar, False, 50, Nothing)
                 MyUtils.MyODBC.Columns.Add(DBCon, DBTrans, tblName, "Code", OdbcType.VarChar, False, 50, Nothing)
-                ' The 50-character width matches the limit checked at 445.
+                ' The 50-character width matches the limit checked in combDropDownCodeKeyDown.
                 MyUtils.MyODBC.Columns.Add(DBCon, DBTrans, tblName, "Description", OdbcType.VarChar, False, 50, Nothing)
                 MyUtils.MyODBC.Columns.Add(DBCon, DBTrans, tblName, "Active", OdbcType.SmallInt, False, -1, Nothing)
                 MyUtils.MyODBC.Columns.Add(DBCon, DBTrans, tblName, "OwnerUID", OdbcType.VarChar, False, 50, Nothing)
@@ -504,7 +504,7 @@ LeaveAndDoIt:
                                         ' The trimmed text becomes the code and the untrimmed text
                                         ' the description.
                                         cls.Add(DDType, sNew.Trim, sNew, OwnerUID, "")
-                                        ' This message text is matched by the catch at 458.
+                                        ' This message text is matched by the catch below.
                                         ' Changing one means changing the other.
                                         If Not cls.mValidRecord Then Throw New ApplicationException("duplicate values")
                                         cls.LoadComb(ComboCtrl, DDType, KeyField, SortDisplayField, sNew, OwnerUID, False)
