@@ -350,8 +350,8 @@ LeaveAndDoIt:
                                   Optional ByVal SelectedValue As String = "", _
                                   Optional ByVal OwnerUID As String = Nothing, _
                                   Optional ByVal UseCombValueMember As Boolean = False)
-        Dim KString As String = ""
-        Dim DStr As String = ""
+        Dim DisplayColumn As String = ""
+        Dim ValueColumn As String = ""
 
         Try
             LoadAll(DDType, SortDisplayField, True, OwnerUID)
@@ -360,20 +360,20 @@ LeaveAndDoIt:
             ' CombDescription property, and NumericCode shows the Code column. The other enum names
             ' are used directly as field names and must match the table columns.
             If SortDisplayField = DropDownSortDisplayField.ExtendedDescription Then
-                KString = "CombDescription"
+                DisplayColumn = "CombDescription"
             ElseIf SortDisplayField = DropDownSortDisplayField.NumericCode Then
-                KString = "Code"
+                DisplayColumn = "Code"
             Else
-                KString = SortDisplayField.ToString()
+                DisplayColumn = SortDisplayField.ToString()
             End If
 
             If UseCombValueMember Then
-                DStr = "CombValueMember"
+                ValueColumn = "CombValueMember"
             Else
-                DStr = KeyField.ToString()
+                ValueColumn = KeyField.ToString()
             End If
 
-            LoadComb(CombCtrl, KString, DStr, SelectedValue, False)
+            LoadComb(CombCtrl, DisplayColumn, ValueColumn, SelectedValue, False)
         Catch ex As Exception
             DisplayError(ex, True)
         End Try
