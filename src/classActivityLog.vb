@@ -83,12 +83,12 @@ Public Class classActivityLog
     ''' </summary>
     Public Function ToList() As Collection
         Dim TmpCol As New Collection
-        Dim TmpCatImport As classDEImportActivity = Nothing
+        Dim TmpImportActivity As classDEImportActivity = Nothing
         Try
             Do While GetNext()
-                TmpCatImport = New classDEImportActivity(mDBCon, mDBTrans)
-                TmpCatImport.LoadByUID(UniqueID, False)
-                TmpCol.Add(TmpCatImport, TmpCatImport.UniqueID)
+                TmpImportActivity = New classDEImportActivity(mDBCon, mDBTrans)
+                TmpImportActivity.LoadByUID(UniqueID, False)
+                TmpCol.Add(TmpImportActivity, TmpImportActivity.UniqueID)
             Loop
         Catch ex As Exception
             Throw
