@@ -56,7 +56,7 @@ Public Class classDashboardAging_List
     Public Overloads Sub Load(ByVal FinancialType As ucDashboard.FinancialTypes, ByVal LVCtrl As ListView, ByVal ByIndividual As Boolean, ByVal StartDate As String, ByVal EndDate As String, ByVal SelectedID As String)
         'Builds the aging report and loads its records
 
-        Dim mSQLFrom As String = ""
+        Dim SQLStatement As String = ""
         Dim GroupByClause As String = ""
         Dim GroupField As String = ""
         Dim WhereClause As String = ""
@@ -106,28 +106,28 @@ Public Class classDashboardAging_List
             End If
 
             If GloablVars.mIsMSAccessDB Then
-                mSQLFrom = mAccessFromClause
+                SQLStatement = mAccessFromClause
             Else
-                mSQLFrom = mSQLFromClause
+                SQLStatement = mSQLFromClause
             End If
 
             ' Each placeholder is replaced once, in this order. Text put in earlier must not
             ' contain a later placeholder name, or that name is rewritten too.
-            mSQLFrom = mSQLFrom.Replace("@Desc", GroupField)
-            mSQLFrom = mSQLFrom.Replace("@Aging", GetAgingSQL(LVCtrl))
+            SQLStatement = SQLStatement.Replace("@Desc", GroupField)
+            SQLStatement = SQLStatement.Replace("@Aging", GetAgingSQL(LVCtrl))
             ' @Group follows the Where in the template, so the extra conditions, each starting
             ' with " And", come before any Group By.
-            mSQLFrom = mSQLFrom.Replace("@Group", WhereClause + " " + GroupByClause)
-            mSQLFrom = mSQLFrom.Replace("@Active", ActiveClause)
+            SQLStatement = SQLStatement.Replace("@Group", WhereClause + " " + GroupByClause)
+            SQLStatement = SQLStatement.Replace("@Active", ActiveClause)
             ' The join is picked by FinancialType even for the <System> row, so that row
             ' covers only clients or only providers.
             If FinancialType = ucDashboard.FinancialTypes.Clients Then
-                mSQLFrom = mSQLFrom.Replace("@Join", mJoinClient)
+                SQLStatement = SQLStatement.Replace("@Join", mJoinClient)
             Else
-                mSQLFrom = mSQLFrom.Replace("@Join", mJoinProvider)
+                SQLStatement = SQLStatement.Replace("@Join", mJoinProvider)
             End If
 
-            Load(mSQLFrom)
+            Load(SQLStatement)
 
         Catch ex As Exception
             Throw ex
