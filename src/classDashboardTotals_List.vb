@@ -69,7 +69,7 @@ Public Class classDashboardTotals_List
                               ByVal SelectedID As String)
         Dim TmpSQL As String = ""
         Dim TmpDesc As String = ""
-        Dim TmpGroup As String = ""
+        Dim TmpWhere As String = ""
         Dim TmpGroupSQL As String = ""
         Dim TmpActive As String = ""
 
@@ -87,22 +87,22 @@ Public Class classDashboardTotals_List
                 TmpActive = mActiveClient
                 If String.IsNullOrWhiteSpace(SelectedID) = False Then
                     ' CLng throws on a non-numeric SelectedID.
-                    TmpGroup &= " And People.ID = " & CLng(SelectedID) & " "
+                    TmpWhere &= " And People.ID = " & CLng(SelectedID) & " "
                 End If
             Else
                 TmpDesc = mDescProvider
                 TmpGroupSQL = "Group By " & TmpDesc
                 TmpActive = mActiveProvider
                 If String.IsNullOrWhiteSpace(SelectedID) = False Then
-                    TmpGroup &= " And CareProvider.CareProviderID = '" & Replace(SelectedID, "'", "''") & "' "
+                    TmpWhere &= " And CareProvider.CareProviderID = '" & Replace(SelectedID, "'", "''") & "' "
                 End If
             End If
             If IsDate(StartDate) = True Then
-                TmpGroup &= " And " & SearchUtils.GenerateWhereClause(modSearchField.SearchFieldDataType.DateField, "ActivityLog.ActivityDate", _
+                TmpWhere &= " And " & SearchUtils.GenerateWhereClause(modSearchField.SearchFieldDataType.DateField, "ActivityLog.ActivityDate", _
                                                     modSearchField.SearchType.GreaterThanOrEqualTo, StartDate, "", False, "")
             End If
             If IsDate(EndDate) = True Then
-                TmpGroup &= " And " & SearchUtils.GenerateWhereClause(modSearchField.SearchFieldDataType.DateField, "ActivityLog.ActivityDate", _
+                TmpWhere &= " And " & SearchUtils.GenerateWhereClause(modSearchField.SearchFieldDataType.DateField, "ActivityLog.ActivityDate", _
                                                     modSearchField.SearchType.LessThanOrEqualTo, EndDate, "", False, "")
             End If
 
@@ -115,7 +115,7 @@ Public Class classDashboardTotals_List
             TmpSQL = TmpSQL.Replace("@Desc", TmpDesc)
             ' The filters begin with " And", so they extend "Where ActivityLog.Active = 1". Group
             ' By comes after them.
-            TmpSQL = TmpSQL.Replace("@Group", TmpGroup & " " & TmpGroupSQL)
+            TmpSQL = TmpSQL.Replace("@Group", TmpWhere & " " & TmpGroupSQL)
             TmpSQL = TmpSQL.Replace("@Active", TmpActive)
             ' The join follows FinancialType even in system mode. For Clients, the inner join then
             ' leaves out activities with no People row, and for providers it leaves out activities
