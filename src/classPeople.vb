@@ -106,21 +106,21 @@ Public Class classPeople
         Dim Columns() As System.Windows.Forms.ColumnHeader
         Dim strKey As String
         Dim frmLook As forLookup = Nothing
-        Dim AS_STR As String = ""
+        Dim SQLFrom As String = ""
         ReDim Columns(0)
         ' Active = 1 and ID > 0 keep inactive rows and non-positive IDs out of the list.
-        Dim WHERE_STR As String = " And People.Active = 1 And People.ID > 0 "
+        Dim SQLWhere As String = " And People.Active = 1 And People.ID > 0 "
 
         Try
             If GloablVars.mIsMSAccessDB Then
-                AS_STR = " From People "
+                SQLFrom = " From People "
             Else
-                AS_STR = " From People "
+                SQLFrom = " From People "
             End If
             ' Each column's Tag holds the SQL select expression, and its Text holds the header
             ' shown in the list.
             LookupConfigure(Columns)
-            frmLook = New forLookup(gConnectionString, AS_STR, WHERE_STR, Columns, "", LoadAll, "")
+            frmLook = New forLookup(gConnectionString, SQLFrom, SQLWhere, Columns, "", LoadAll, "")
             frmLook.Text = "Lookup Client"
             frmLook.butNew.Visible = AllowNew
             frmLook.combSelectField.Text = DefaultField
