@@ -170,7 +170,7 @@ Module modDatabaseUpdate
             Dim sTable As String
             Dim dbcmd As OdbcCommand
             Dim sSQL As String
-            Dim idxID As String
+            Dim sIndexSQL As String
 
             sTable = "DEImportFile"
             dbcmd = New OdbcCommand("", DBCon, DBTrans)
@@ -205,8 +205,8 @@ Module modDatabaseUpdate
 
                     ' This index serves lookups that filter on file name and file creation date
                     ' together.
-                    idxID = "Create Index IDX01_" & sTable & " On [" & sTable & "] (FileName, FileCreatedDate)"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX01_" & sTable & " On [" & sTable & "] (FileName, FileCreatedDate)"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
                 End If
             Catch ex As Exception
@@ -221,7 +221,7 @@ Module modDatabaseUpdate
             Dim sTable As String
             Dim dbcmd As OdbcCommand
             Dim sSQL As String
-            Dim idxID As String
+            Dim sIndexSQL As String
 
             sTable = "DEImportActivity"
             dbcmd = New OdbcCommand("", DBCon, DBTrans)
@@ -263,15 +263,15 @@ Module modDatabaseUpdate
                     dbcmd.ExecuteNonQuery()
 
                     ' This index serves queries on the date an activity row was added.
-                    idxID = "Create Index IDX01_" & sTable & " On [" & sTable & "] ([AddedDate])"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX01_" & sTable & " On [" & sTable & "] ([AddedDate])"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
 
                     ' No foreign key to DEImportFile is declared, so the database does not reject
                     ' activity rows whose DEImportFileUID matches no file. This index only speeds
                     ' up finding all rows of one file.
-                    idxID = "Create Index IDX02_" & sTable & " On [" & sTable & "] ([DEImportFileUID])"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX02_" & sTable & " On [" & sTable & "] ([DEImportFileUID])"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
                 End If
                 ' This sits outside the If, so it runs for existing tables as well as new ones. A
