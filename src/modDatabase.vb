@@ -5,7 +5,7 @@ Imports SeltaNia.MyUtils.DotNetUtils
 
 Module modDatabase
     Public Function UpdateDB(ByVal DBCon As OdbcConnection, ByVal UserID As String) As Boolean
-        Dim dblDBVersion As Decimal = Nothing
+        Dim decDBVersion As Decimal = Nothing
         Dim trans As OdbcTransaction = Nothing
         Dim dbVer As classDBVersion = Nothing
 
@@ -15,18 +15,18 @@ Module modDatabase
             If Tables.DoesExist(DBCon, Nothing, gTablePrefix & "DBVersion", False) = True Then
                 Try
                     dbVer = New classDBVersion(DBCon, gTablePrefix, trans)
-                    dblDBVersion = dbVer.MaxVersion
+                    decDBVersion = dbVer.MaxVersion
                 Catch ex As Exception
                     DisplayError(ex, True)
-                    dblDBVersion = Nothing
+                    decDBVersion = Nothing
                 End Try
             Else
-                dblDBVersion = Nothing
+                decDBVersion = Nothing
             End If
 
-            If dblDBVersion < 1.14 OrElse Debugger.IsAttached = True Then
+            If decDBVersion < 1.14 OrElse Debugger.IsAttached = True Then
                 trans = DBCon.BeginTransaction
-                Update(DBCon, trans, dblDBVersion)
+                Update(DBCon, trans, decDBVersion)
                 dbVer = New classDBVersion(DBCon, gTablePrefix, trans)
                 dbVer.Add(1.14D, UserID)
                 trans.Commit()
