@@ -434,8 +434,6 @@ Public MustInherit Class classGenericDataAccess
 		Dim Obj As Type = Nothing
 		Dim Prop As PropertyInfo = Nothing
 
-		Dim Val As String = ""
-
 		Try
 			Col = New Collection
 
@@ -1146,7 +1144,7 @@ Public MustInherit Class classGenericDataAccess
 	Public Property EnteredDate() As String
 		Get
 			If mValidRecord AndAlso mRow("EnteredDate") IsNot DBNull.Value Then
-				Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("EnteredDate"))
+				Return String.Format(gcDateTime, mRow("EnteredDate"))
 			Else
 				Return ""
 			End If
@@ -1170,7 +1168,7 @@ Public MustInherit Class classGenericDataAccess
 	Public Property ModifiedDate() As String
 		Get
 			If mValidRecord AndAlso mRow("ModifiedDate") IsNot DBNull.Value Then
-				Return String.Format("{0:MM/dd/yyyy HH:mm}", mRow("ModifiedDate"))
+				Return String.Format(gcDateTime, mRow("ModifiedDate"))
 			Else
 				Return ""
 			End If

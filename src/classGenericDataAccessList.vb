@@ -222,7 +222,6 @@ Public MustInherit Class classGenericDataAccessList
         Dim col As Collection = Nothing
         Dim objType As Type = Nothing
 
-        Dim filePath As String = ""
         Try
 
             col = New Collection
@@ -231,7 +230,7 @@ Public MustInherit Class classGenericDataAccessList
                 ' mid-loop.
                 Application.DoEvents()
                 cv = New classGenericDataAccess.classCombValues
-                If Not DirectCast(mTable, DataTable).Columns.Contains(DisplayMemberColumn) Then
+                If Not mTable.Columns.Contains(DisplayMemberColumn) Then
                     ' A name that is not a column is read instead as a public property of the
                     ' derived class for the current row. A name that is neither fails here.
                     objType = Me.GetType
@@ -241,7 +240,7 @@ Public MustInherit Class classGenericDataAccessList
                     ' CStr throws on a DBNull value, so the columns used must not hold nulls.
                     cv.DisplayMember = CStr(mRow(mTable.Columns(DisplayMemberColumn).Ordinal))
                 End If
-                If Not DirectCast(mTable, DataTable).Columns.Contains(ValueMemberColumn) Then
+                If Not mTable.Columns.Contains(ValueMemberColumn) Then
                     objType = Me.GetType
                     ValMemObj = objType.GetProperty(ValueMemberColumn)
                     cv.ValueMember = CStr(ValMemObj.GetValue(Me, Nothing))
@@ -301,7 +300,7 @@ Public MustInherit Class classGenericDataAccessList
         Get
             Try
                 If mValidRecord = True Then
-                    Return CLng(DirectCast(mTable, DataTable).Rows.Count)
+                    Return mTable.Rows.Count
                 End If
                 Return 0
             Catch ex As Exception
@@ -311,13 +310,11 @@ Public MustInherit Class classGenericDataAccessList
     End Property
     Public ReadOnly Property EnteredDate() As String
         Get
-            Dim Temp As String = ""
             If mValidRecord = True Then
                 If Not mRow("EnteredDate") Is System.DBNull.Value Then
                     ' This gives month first, a 24-hour clock and no seconds.
-                    Temp = String.Format("{0:MM/dd/yyyy HH:mm}", mRow("EnteredDate"))
+                    Return String.Format(gcDateTime, mRow("EnteredDate"))
                 End If
-                Return Temp
             End If
             Return ""
         End Get
@@ -334,13 +331,10 @@ Public MustInherit Class classGenericDataAccessList
     End Property
     Public ReadOnly Property ModifiedDate() As String
         Get
-            Dim Temp As String = ""
-
             If mValidRecord = True Then
                 If Not mRow("ModifiedDate") Is System.DBNull.Value Then
-                    Temp = String.Format("{0:MM/dd/yyyy HH:mm}", mRow("ModifiedDate"))
+                    Return String.Format(gcDateTime, mRow("ModifiedDate"))
                 End If
-                Return Temp
             End If
             Return ""
         End Get

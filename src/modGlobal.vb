@@ -12,7 +12,6 @@ Module modGlobal
         Dim adpAudit As OdbcDataAdapter = Nothing
         Dim tblAudit As New DataTable
         Dim drwAudit As DataRow = Nothing
-        Dim intLoopCount As Integer = 0
 
         Try
 
@@ -101,9 +100,7 @@ Module modGlobal
     End Sub
     Public Function MyCheckEnabledKey(ByVal LVColumnEnabledKey As String) As Boolean
 
-        Dim MyReturn As Boolean = False
-
-        Return MyReturn
+        Return False
 
 
     End Function

@@ -3,7 +3,7 @@ Imports SeltaNia.MyUtils
 Imports SeltaNia.modDeclarations
 Imports SeltaNia.MyReports
 
-Module modDatabase01
+Module modDatabaseUpdate
     ''' <summary>
     ''' Runs the whole upgrade inside the caller's DBTrans: tables first, then the list view layout
     ''' table and its defaults, then added columns, then data corrections. DBVer is the version the
@@ -13,9 +13,6 @@ Module modDatabase01
     ''' </summary>
     Friend Sub Update(ByVal DBCon As OdbcConnection, ByVal DBTrans As OdbcTransaction, ByVal DBVer As Decimal)
         Dim objLVCtrl As classListViewCtrlSetup
-        Dim objUtilityReport As MyReports.classReport = Nothing
-        Dim objSearchField As classSearchField = Nothing
-        Dim objTabCtrl As classTabCtrlSetup = Nothing
 
         objLVCtrl = Nothing
         Try
@@ -42,9 +39,6 @@ Module modDatabase01
             ' A bare Throw keeps the original stack trace. Nothing is committed or rolled back
             ' here; that is left to whoever owns DBTrans.
             Throw
-        Finally
-            DotNetUtils.DisposeObject(objUtilityReport)
-            DotNetUtils.DisposeObject(objSearchField)
         End Try
     End Sub
 
@@ -176,7 +170,7 @@ Module modDatabase01
             Dim sTable As String
             Dim dbcmd As OdbcCommand
             Dim sSQL As String
-            Dim idxID As String
+            Dim sIndexSQL As String
 
             sTable = "DEImportFile"
             dbcmd = New OdbcCommand("", DBCon, DBTrans)
@@ -211,8 +205,8 @@ Module modDatabase01
 
                     ' This index serves lookups that filter on file name and file creation date
                     ' together.
-                    idxID = "Create Index IDX01_" & sTable & " On [" & sTable & "] (FileName, FileCreatedDate)"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX01_" & sTable & " On [" & sTable & "] (FileName, FileCreatedDate)"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
                 End If
             Catch ex As Exception
@@ -227,7 +221,7 @@ Module modDatabase01
             Dim sTable As String
             Dim dbcmd As OdbcCommand
             Dim sSQL As String
-            Dim idxID As String
+            Dim sIndexSQL As String
 
             sTable = "DEImportActivity"
             dbcmd = New OdbcCommand("", DBCon, DBTrans)
@@ -269,15 +263,15 @@ Module modDatabase01
                     dbcmd.ExecuteNonQuery()
 
                     ' This index serves queries on the date an activity row was added.
-                    idxID = "Create Index IDX01_" & sTable & " On [" & sTable & "] ([AddedDate])"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX01_" & sTable & " On [" & sTable & "] ([AddedDate])"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
 
                     ' No foreign key to DEImportFile is declared, so the database does not reject
                     ' activity rows whose DEImportFileUID matches no file. This index only speeds
                     ' up finding all rows of one file.
-                    idxID = "Create Index IDX02_" & sTable & " On [" & sTable & "] ([DEImportFileUID])"
-                    dbcmd.CommandText = idxID
+                    sIndexSQL = "Create Index IDX02_" & sTable & " On [" & sTable & "] ([DEImportFileUID])"
+                    dbcmd.CommandText = sIndexSQL
                     dbcmd.ExecuteNonQuery()
                 End If
                 ' This sits outside the If, so it runs for existing tables as well as new ones. A
