@@ -100,7 +100,9 @@ Module modGlobal
     End Sub
     Public Function MyCheckEnabledKey(ByVal LVColumnEnabledKey As String) As Boolean
 
-        Return False
+        Dim MyReturn As Boolean = False
+
+        Return MyReturn
 
 
     End Function
